@@ -502,14 +502,14 @@ Partial Public Class frmMain
     ''' Any failure while loading departments is ignored, so leaving the box never raises an error
     ''' to the user.
     ''' </summary>
-    Private Sub txtDestDatabase_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txtDestDatabase_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtDestDatabase.Leave
         Try
             LoadDepartments()
         Catch ex As Exception
         End Try
     End Sub
 
-    Private Sub btnImageBrowse_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnImageBrowse_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnImageBrowse.Click
         If dlgFolder.ShowDialog() = Windows.Forms.DialogResult.OK Then
             txtSrcImages.Text = dlgFolder.SelectedPath
         End If
@@ -519,11 +519,119 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub btnSrcFile_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnSrcFile_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSrcFile.Click
         If dlgFile.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ' SafeFileName holds only the file name and extension, without its folder.
             txtSrcDatabase.Text = dlgFile.SafeFileName
         End If
+    End Sub
+
+    Private Sub btnSrcBrowse_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSrcBrowse.Click
+        If dlgFolder.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            txtSrcData.Text = dlgFolder.SelectedPath
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The log file need not exist yet: Convert creates it, or adds to it.
+    ''' </summary>
+    Private Sub btnLog_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnLog.Click
+        Using dlgLog As New SaveFileDialog()
+            dlgLog.OverwritePrompt = False
+            If dlgLog.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                txtLog.Text = dlgLog.FileName
+            End If
+        End Using
+    End Sub
+
+    Private Sub linkSaveSettings_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles linkSaveSettings.LinkClicked
+        SaveSetting(SETTINGS_APP, SETTINGS_SECTION, "Server", txtDestSql.Text)
+        SaveSetting(SETTINGS_APP, SETTINGS_SECTION, "Database", txtDestDatabase.Text)
+    End Sub
+
+    Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        txtDestSql.Text = GetSetting(SETTINGS_APP, SETTINGS_SECTION, "Server", txtDestSql.Text)
+        txtDestDatabase.Text = GetSetting(SETTINGS_APP, SETTINGS_SECTION, "Database", txtDestDatabase.Text)
+    End Sub
+
+    ''' <summary>
+    ''' Runs the routine of every checked area, in an order that stores documents before the areas
+    ''' that look documents up. Each area opens its own source connection, so an area whose
+    ''' source cannot be opened stops the run without touching the areas before it. The run stops
+    ''' when a routine sets mWarning or throws; the error goes to the log and the status line.
+    ''' </summary>
+    Private Sub btnConvert_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnConvert.Click
+        If txtLog.Text = "" Then
+            MessageBox.Show("Please select a log file.", "No Log File Selected")
+            Exit Sub
+        End If
+
+        Dim destConnection As String = SQLCLIENT_CONSTR.Replace("[server]", txtDestSql.Text).Replace("[database]", txtDestDatabase.Text)
+        Dim sourceFolder As String = txtSrcData.Text
+        Dim vfpOleDb As String = VFP_OLEDB_CONSTR.Replace("C:\MyDataDirectory", sourceFolder.TrimEnd("\"c))
+        Dim vfpOdbc As String = VFP_CONSTR & sourceFolder
+        Dim access As String = If(txtSrcDatabase.Text.ToLower().EndsWith(".accdb"), ACE_CONSTR, JET_CONSTR)
+        access = access.Replace("[FilePath]", sourceFolder).Replace("[Database]", txtSrcDatabase.Text).Replace("[password]", "")
+        Dim conDest As New SqlConnection(destConnection)
+
+        mLogFile = New FileStream(txtLog.Text, FileMode.Append, FileAccess.Write)
+        mLogWriter = New StreamWriter(mLogFile)
+        mWarning = False
+        Try
+            conDest.Open()
+            DataController.Initialize(destConnection)
+
+            If chkCust.Checked Then
+                UpdateStatus("Converting " & chkCust.Text, True)
+                Using conSrc As New OdbcConnection(vfpOdbc), conCust As New OleDbConnection(SQL_CONSTR.Replace("[server]", txtDestSql.Text).Replace("[database]", txtDestDatabase.Text))
+                    conSrc.Open()
+                    conCust.Open()
+                    ConvertCustomers(conSrc, conCust)
+                End Using
+            End If
+            RunOleDbArea(chkDocs, vfpOleDb, AddressOf ConvertDocs, conDest)
+            RunOleDbArea(chkLegal, vfpOleDb, AddressOf ConvertCityLegals, conDest)
+            RunOleDbArea(chkTRSLegals, vfpOleDb, AddressOf ConvertTRSLegals, conDest)
+            RunOleDbArea(chkNames, vfpOleDb, AddressOf ConvertGrantors, conDest)
+            RunOleDbArea(chkPartyAddress, vfpOleDb, AddressOf ConvertGrantees, conDest)
+            If chkRelated.Checked AndAlso Not mWarning Then
+                UpdateStatus("Converting " & chkRelated.Text, True)
+                Using conSrc As New OdbcConnection(vfpOdbc)
+                    conSrc.Open()
+                    ConvertRelatedDocsGarlavio(conSrc, conDest)
+                End Using
+            End If
+            RunOleDbArea(chkParcel, vfpOleDb, AddressOf ConvertAssessorNumbers, conDest)
+            ' Images reads no source connection, only the image folder.
+            RunOleDbArea(chkImages, Nothing, AddressOf ConvertImagesGarlavio, conDest)
+            RunOleDbArea(chkBirth, access, AddressOf ConvertBirth, conDest)
+            RunOleDbArea(chkDeath, access, AddressOf ConvertDeath, conDest)
+            RunOleDbArea(chkDischarge, access, AddressOf ConvertDischarge, conDest)
+
+            UpdateStatus(If(mWarning, "Conversion stopped.", "Conversion complete."), True)
+        Catch ex As Exception
+            UpdateStatus("Conversion stopped: " & ex.Message, True)
+        Finally
+            conDest.Close()
+            mLogWriter.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Runs one checked area whose source is an OLE DB connection, opened only for that area. No
+    ''' connection string means the routine reads no source, and it is given none.
+    ''' </summary>
+    Private Sub RunOleDbArea(ByVal area As CheckBox, ByVal sourceConnection As String, ByVal routine As Action(Of OleDbConnection, SqlConnection), ByVal conDest As SqlConnection)
+        If Not area.Checked OrElse mWarning Then Exit Sub
+        UpdateStatus("Converting " & area.Text, True)
+        If sourceConnection Is Nothing Then
+            routine(Nothing, conDest)
+            Exit Sub
+        End If
+        Using conSrc As New OleDbConnection(sourceConnection)
+            conSrc.Open()
+            routine(conSrc, conDest)
+        End Using
     End Sub
 
 End Class

@@ -96,6 +96,45 @@ Partial Public Class frmMain
     Private mLogWriter As StreamWriter
     Private mWarning As Boolean
 
+    ''' <summary>
+    ''' Where SaveSetting keeps the destination server and database between runs.
+    ''' </summary>
+    Private Const SETTINGS_APP As String = "PelneVan"
+    Private Const SETTINGS_SECTION As String = "Destination"
+
+    ''' <summary>
+    ''' Writes one line to the log. Callers flush when the line must reach the file at once.
+    ''' </summary>
+    Private Sub WriteLogEntry(ByVal text As String)
+        mLogWriter.WriteLine(text)
+    End Sub
+
+    ''' <summary>
+    ''' Shows the text in the status line and repaints it; with writeToLog it also goes to the log.
+    ''' </summary>
+    Private Sub UpdateStatus(ByVal text As String, ByVal writeToLog As Boolean)
+        lblStatus.Text = text
+        lblStatus.Refresh()
+        If writeToLog Then WriteLogEntry(text)
+    End Sub
+
+    ''' <summary>
+    ''' Fills the department list with the display names of the destination's departments.
+    ''' </summary>
+    Private Sub LoadDepartments()
+        Using con As New SqlConnection(SQLCLIENT_CONSTR.Replace("[server]", txtDestSql.Text).Replace("[database]", txtDestDatabase.Text))
+            con.Open()
+            Using cmd As New SqlCommand("SELECT DisplayName FROM Departments ORDER BY DisplayName", con)
+                Using rdr As SqlDataReader = cmd.ExecuteReader()
+                    cboDepartments.Items.Clear()
+                    While rdr.Read()
+                        cboDepartments.Items.Add(rdr.GetString(0))
+                    End While
+                End Using
+            End Using
+        End Using
+    End Sub
+
     <System.Diagnostics.DebuggerNonUserCode()> _
     Public Sub New()
         InitializeComponent()
