@@ -649,6 +649,7 @@ Partial Public Class frmMain
                 instrument.Party2 = String.Empty
 
                 DataController.Instruments.StoreInstrument(instrument)
+                instrumentID = GetInstIDByCode(conDest, instrumentCode)
 
                 WriteLogEntry(docNum & "> Instrument not found. Added new instrument using code " & instrumentCode & " for the name and code fields.")
             End If

@@ -208,7 +208,7 @@ Public Class Database
         Rule("@@IDENTITY\b", "last_insert_rowid()"),
         Rule("\bSCOPE_IDENTITY\s*\(\s*\)", "last_insert_rowid()"),
         Rule("\bGETDATE\s*\(\s*\)", "datetime('now','localtime')"),
-        Rule("\bLimit\b", "[Limit]"),
+        Rule("(?<![@\w])Limit\b", "[Limit]"),
         Rule("\bint\s+IDENTITY\s*\(\s*\d+\s*,\s*\d+\s*\)\s+PRIMARY\s+KEY", "INTEGER PRIMARY KEY AUTOINCREMENT"),
         Rule("\(\s*max\s*\)", ""),
         Rule("\b(n?varchar|n?char)\b(\s*\(\s*\d+\s*\))?", "$0 COLLATE NOCASE")}

@@ -17,7 +17,7 @@ Public Class DocumentProvider
     Public Overrides Function GetDocumentByCode(ByVal code As String) As Document
         ' Single quotes are doubled before the code is embedded in the literal, so A'1 becomes
         ' 'A''1'. A null code is replaced first because calling Replace on Nothing would throw.
-        Return GetSingleItemQuery(Of Document)("SELECT * FROM Documents WHERE Docnumber = '" & If(code, "").Replace("'", "''") & "'")
+        Return GetSingleItemQuery(Of Document)("SELECT * FROM Documents WHERE Docnumber = '" & If(code, "").Replace("'", "''") & "'", AddressOf documentFromReader)
 
     End Function
 
@@ -99,6 +99,48 @@ Public Class DocumentProvider
 
         Return params
 
+    End Function
+
+    ''' <summary>
+    ''' Builds a document from a Documents row, column by column.
+    ''' </summary>
+    Private Function documentFromReader(ByVal reader As IDataReader) As Document
+        Dim d As New Document
+        d.Id = GetInt(reader, reader.GetOrdinal("DocID"))
+        d.DocNum = GetString(reader, reader.GetOrdinal("DocNumber"))
+        d.DeptID = GetInt(reader, reader.GetOrdinal("DepartmentID"))
+        d.DocDate = GetNullableDate(reader, reader.GetOrdinal("DocumentDate"))
+        d.RecDateTime = GetDate(reader, reader.GetOrdinal("RecordDateTime"))
+        d.Pages = GetInt(reader, reader.GetOrdinal("Pages"))
+        d.CustID = GetInt(reader, reader.GetOrdinal("CustomerID"))
+        d.Notes = GetString(reader, reader.GetOrdinal("Notes"))
+        d.Consideration = GetDecimal(reader, reader.GetOrdinal("Consideration"))
+        d.UCCDesc = GetString(reader, reader.GetOrdinal("UCCDesc"))
+        d.ReturnTo = GetString(reader, reader.GetOrdinal("ReturnTo"))
+        d.ReturnAddress1 = GetString(reader, reader.GetOrdinal("ReturnAdd1"))
+        d.ReturnAddress2 = GetString(reader, reader.GetOrdinal("ReturnAdd2"))
+        d.ReturnCity = GetString(reader, reader.GetOrdinal("ReturnCity"))
+        d.ReturnState = GetString(reader, reader.GetOrdinal("ReturnState"))
+        d.ReturnZip = GetString(reader, reader.GetOrdinal("ReturnZip"))
+        d.DateReturned = GetNullableDate(reader, reader.GetOrdinal("DateReturned"))
+        d.FileNumber = GetString(reader, reader.GetOrdinal("FileNumber"))
+        d.DateCreated = GetDate(reader, reader.GetOrdinal("CreateDateTime"))
+        d.CreatorID = GetInt(reader, reader.GetOrdinal("CreatorID"))
+        d.DateModified = GetDate(reader, reader.GetOrdinal("LastModDateTime"))
+        d.LastModID = GetInt(reader, reader.GetOrdinal("LastModID"))
+        d.ReceivedFrom = GetString(reader, reader.GetOrdinal("ReceivedFrom"))
+        d.Paid = GetDecimal(reader, reader.GetOrdinal("Paid"))
+        d.ReleasedBy = GetString(reader, reader.GetOrdinal("ReleasedBy"))
+        d.Exempt = GetBoolean(reader, reader.GetOrdinal("Exempt"))
+        d.Charged = GetBoolean(reader, reader.GetOrdinal("Charged"))
+        d.TitleNumber = GetString(reader, reader.GetOrdinal("TitleNumber"))
+        d.DateValidated = GetNullableDate(reader, reader.GetOrdinal("ValidatedDate"))
+        d.eVendorID = GetInt(reader, reader.GetOrdinal("eVendorID"))
+        d.ReceiptID = GetInt(reader, reader.GetOrdinal("ReceiptID"))
+        d.eRecorded = GetBoolean(reader, reader.GetOrdinal("eRecorded"))
+        d.PrintReturnLabel = GetBoolean(reader, reader.GetOrdinal("PrintReturnLabel"))
+        d.OldDocNumber = GetString(reader, reader.GetOrdinal("oldDocNumber"))
+        Return d
     End Function
 
 End Class

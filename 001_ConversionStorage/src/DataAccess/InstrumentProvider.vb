@@ -20,7 +20,7 @@ Namespace DataAccess
         ''' stays inside the SQL string literal, so O'Neil becomes O''Neil.
         ''' </summary>
         Public Overrides Function GetInstrumentByCode(ByVal code As String) As Domain.Instrument
-            Return GetSingleItemQuery(Of Domain.Instrument)("SELECT * FROM Instruments WHERE Code = '" & If(code, String.Empty).Replace("'", "''") & "'")
+            Return GetSingleItemQuery(Of Domain.Instrument)("SELECT * FROM Instruments WHERE Code = '" & If(code, String.Empty).Replace("'", "''") & "'", AddressOf instrumentFromReader)
         End Function
 
         ''' <summary>
@@ -106,6 +106,38 @@ Namespace DataAccess
             par.Add(New Parameter("@FileNumberGroupID", DbType.Int32, If(instrument.FileNumberGroupID.Value > 0, instrument.FileNumberGroupID.Value, System.Data.SqlTypes.SqlInt32.Null)))
             par.Add(New Parameter("@eRecordingSchemaID", DbType.Int32, If(instrument.eRecordingSchemaID.Value > 0, instrument.eRecordingSchemaID.Value, System.Data.SqlTypes.SqlInt32.Null)))
             Return par
+        End Function
+
+        ''' <summary>
+        ''' Builds an instrument from an Instruments row. The flags that Instrument fixes are not
+        ''' read.
+        ''' </summary>
+        Private Function instrumentFromReader(ByVal reader As IDataReader) As Domain.Instrument
+            Dim i As New Domain.Instrument
+            i.Id = GetInt(reader, reader.GetOrdinal("InstrumentID"))
+            i.Name = GetString(reader, reader.GetOrdinal("Name"))
+            i.Code = GetString(reader, reader.GetOrdinal("Code"))
+            i.BookTypeID = GetInt(reader, reader.GetOrdinal("BookTypeID"))
+            i.Party1 = GetString(reader, reader.GetOrdinal("Party1"))
+            i.Party2 = GetString(reader, reader.GetOrdinal("Party2"))
+            i.FeeStructureID = GetInt(reader, reader.GetOrdinal("FeeStructureID"))
+            i.FieldGroupID = GetInt(reader, reader.GetOrdinal("FieldGroupID"))
+            i.ShowExtendedTab = GetBoolean(reader, reader.GetOrdinal("ShowExtendedTab"))
+            i.ShowAssessorTab = GetBoolean(reader, reader.GetOrdinal("ShowAssessorTab"))
+            i.ShowCollateralTab = GetBoolean(reader, reader.GetOrdinal("ShowCollateralTab"))
+            i.DocLabel = GetString(reader, reader.GetOrdinal("DocLabel"))
+            i.DocLabel2 = GetString(reader, reader.GetOrdinal("DocLabel2"))
+            i.LienSearch = GetBoolean(reader, reader.GetOrdinal("LienSearch"))
+            i.WorkflowSchemaID = GetInt(reader, reader.GetOrdinal("WorkflowSchemaID"))
+            i.SalesReport = GetBoolean(reader, reader.GetOrdinal("SalesReport"))
+            i.eRecord = GetBoolean(reader, reader.GetOrdinal("eRecord"))
+            i.MortgageReg = GetBoolean(reader, reader.GetOrdinal("MortgageRegistration"))
+            i.PT55 = GetBoolean(reader, reader.GetOrdinal("PT55"))
+            i.HasLabelsDefined = GetBoolean(reader, reader.GetOrdinal("HasLabelsDefined"))
+            i.ExportToiDoc = GetBoolean(reader, reader.GetOrdinal("ExportToiDoc"))
+            i.FileNumberGroupID = GetInt(reader, reader.GetOrdinal("FileNumberGroupID"))
+            i.eRecordingSchemaID = GetInt(reader, reader.GetOrdinal("eRecordingSchemaID"))
+            Return i
         End Function
 
     End Class

@@ -268,7 +268,7 @@ Namespace DataAccess
             ' The receipt number is written straight into the SQL text, so each single quote in it
             ' is doubled to keep it inside the string literal. For example, the code AB'12 becomes
             ' the literal 'AB''12'. Any change to how this query is built must keep that doubling.
-            Return Me.GetSingleItemQuery(Of Receipt)("SELECT * FROM Receipts WHERE ReceiptNumber = '" & Replace(code, "'", "''") & "'")
+            Return Me.GetSingleItemQuery(Of Receipt)("SELECT * FROM Receipts WHERE ReceiptNumber = '" & Replace(code, "'", "''") & "'", AddressOf receiptFromReader)
         End Function
 
         Private Sub StoreSingleReceipt(ByVal receipt As ConversionStorage.Domain.Receipt)
@@ -361,6 +361,41 @@ Namespace DataAccess
 
 
             Return parms
+        End Function
+
+        ''' <summary>
+        ''' Builds a receipt from a Receipts row, column by column.
+        ''' </summary>
+        Private Function receiptFromReader(ByVal reader As IDataReader) As Receipt
+            Dim r As New Receipt
+            r.ReceiptID = GetInt(reader, reader.GetOrdinal("ReceiptID"))
+            r.CashDrawerID = GetInt(reader, reader.GetOrdinal("CashDrawerID"))
+            r.ReceiptNumber = GetString(reader, reader.GetOrdinal("ReceiptNumber"))
+            r.ReceiptType = GetInt(reader, reader.GetOrdinal("Type"))
+            r.UserID = GetInt(reader, reader.GetOrdinal("UserID"))
+            r.ReceiptDateTime = GetNullableDate(reader, reader.GetOrdinal("ReceiptDateTime"))
+            r.Memo = GetString(reader, reader.GetOrdinal("Memo"))
+            r.CustomeriD = GetInt(reader, reader.GetOrdinal("CustomerID"))
+            r.CustomerName = GetString(reader, reader.GetOrdinal("CustomerName"))
+            r.CustomerAdd1 = GetString(reader, reader.GetOrdinal("CustomerAdd1"))
+            r.CustomerAdd2 = GetString(reader, reader.GetOrdinal("CustomerAdd2"))
+            r.CustomerCity = GetString(reader, reader.GetOrdinal("CustomerCity"))
+            r.CustomerState = GetString(reader, reader.GetOrdinal("CustomerState"))
+            r.CustomerZip = GetString(reader, reader.GetOrdinal("CustomerZip"))
+            r.ReturnName = GetString(reader, reader.GetOrdinal("ReturnName"))
+            r.ReturnAdd1 = GetString(reader, reader.GetOrdinal("ReturnAdd1"))
+            r.ReturnAdd2 = GetString(reader, reader.GetOrdinal("ReturnAdd2"))
+            r.ReturnCity = GetString(reader, reader.GetOrdinal("ReturnCity"))
+            r.ReturnState = GetString(reader, reader.GetOrdinal("ReturnState"))
+            r.ReturnZip = GetString(reader, reader.GetOrdinal("ReturnZip"))
+            r.Void = GetBoolean(reader, reader.GetOrdinal("Void"))
+            r.Printed = GetBoolean(reader, reader.GetOrdinal("Printed"))
+            r.Changed = GetBoolean(reader, reader.GetOrdinal("Changed"))
+            r.CreateDateTime = GetNullableDate(reader, reader.GetOrdinal("CreateDateTime"))
+            r.eRecorded = GetBoolean(reader, reader.GetOrdinal("eRecorded"))
+            If Not reader.IsDBNull(reader.GetOrdinal("eVendorID")) Then r.eVendorID = GetInt(reader, reader.GetOrdinal("eVendorID"))
+            If Not reader.IsDBNull(reader.GetOrdinal("epackageID")) Then r.ePackageID = GetInt(reader, reader.GetOrdinal("epackageID"))
+            Return r
         End Function
 
 #End Region
