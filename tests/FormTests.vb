@@ -61,13 +61,21 @@ Public Class FormTests
 
     <Fact>
     Public Sub SavedServerSettingsComeBackAtTheNextStart()
+        ' The user's own saved settings are put back afterwards.
+        Dim savedServer As String = GetSetting("PelneVan", "Destination", "Server")
+        Dim savedDatabase As String = GetSetting("PelneVan", "Destination", "Database")
         Dim link = Find(Of LinkLabel)("linkSaveSettings")
-        Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
-        Using restarted As New frmMain()
-            restarted.Show()
-            Assert.Equal(ServerName, restarted.Controls.Find("txtDestSql", True)(0).Text)
-            Assert.Equal(_dbName, restarted.Controls.Find("txtDestDatabase", True)(0).Text)
-        End Using
+        Try
+            Raise(link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+            Using restarted As New frmMain()
+                restarted.Show()
+                Assert.Equal(ServerName, restarted.Controls.Find("txtDestSql", True)(0).Text)
+                Assert.Equal(_dbName, restarted.Controls.Find("txtDestDatabase", True)(0).Text)
+            End Using
+        Finally
+            SaveSetting("PelneVan", "Destination", "Server", savedServer)
+            SaveSetting("PelneVan", "Destination", "Database", savedDatabase)
+        End Try
     End Sub
 
     <Fact>
