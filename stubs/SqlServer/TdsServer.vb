@@ -82,8 +82,8 @@ Friend Class TdsSession
                     Case Else : Send(New TokenWriter().Done(&HFD, &H20, 0).ToArray())
                 End Select
             Loop
-        Catch ex As IOException
-        Catch ex As ObjectDisposedException
+        Catch ex As Exception
+            ' A client that goes away, or a request the stand-in cannot read, ends this session only.
         Finally
             _client.Close()
         End Try
@@ -254,13 +254,17 @@ Friend Class TdsSession
         r.ReadUShort()
         Dim values As New List(Of Object)
         Dim parameters As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
-        While r.HasMore
-            Dim name As String = r.Text(r.Byte())
-            r.Byte()
-            Dim value As Object = r.Value()
-            values.Add(value)
-            If name <> "" Then parameters(name.TrimStart("@"c)) = value
-        End While
+        Try
+            While r.HasMore
+                Dim name As String = r.Text(r.Byte())
+                r.Byte()
+                Dim value As Object = r.Value()
+                values.Add(value)
+                If name <> "" Then parameters(name.TrimStart("@"c)) = value
+            End While
+        Catch ex As SqlStandInException
+            Return New TokenWriter().[Error](50000, ex.Message).ReturnStatus(1).Done(&HFE, 2, 0).ToArray()
+        End Try
         If Not procedure.Equals("sp_executesql", StringComparison.OrdinalIgnoreCase) OrElse values.Count = 0 Then
             Return New TokenWriter().[Error](2812, "Could not find stored procedure '" & procedure & "'.").ReturnStatus(1).Done(&HFE, 2, 0).ToArray()
         End If
