@@ -566,7 +566,7 @@ Partial Public Class frmMain
             Exit Sub
         End If
 
-        Dim destConnection As String = SQLCLIENT_CONSTR.Replace("[server]", txtDestSql.Text).Replace("[database]", txtDestDatabase.Text)
+        Dim destConnection As String = DestinationConnection(SQLCLIENT_CONSTR)
         Dim sourceFolder As String = txtSrcData.Text
         Dim vfpOleDb As String = VFP_OLEDB_CONSTR.Replace("C:\MyDataDirectory", sourceFolder.TrimEnd("\"c))
         Dim vfpOdbc As String = VFP_CONSTR & sourceFolder
@@ -583,7 +583,7 @@ Partial Public Class frmMain
 
             If chkCust.Checked Then
                 UpdateStatus("Converting " & chkCust.Text, True)
-                Using conSrc As New OdbcConnection(vfpOdbc), conCust As New OleDbConnection(SQL_CONSTR.Replace("[server]", txtDestSql.Text).Replace("[database]", txtDestDatabase.Text))
+                Using conSrc As New OdbcConnection(vfpOdbc), conCust As New OleDbConnection(DestinationConnection(SQL_CONSTR))
                     conSrc.Open()
                     conCust.Open()
                     ConvertCustomers(conSrc, conCust)

@@ -119,10 +119,17 @@ Partial Public Class frmMain
     End Sub
 
     ''' <summary>
+    ''' A destination connection template with the server and database of the form filled in.
+    ''' </summary>
+    Private Function DestinationConnection(ByVal template As String) As String
+        Return template.Replace("[server]", txtDestSql.Text).Replace("[database]", txtDestDatabase.Text)
+    End Function
+
+    ''' <summary>
     ''' Fills the department list with the display names of the destination's departments.
     ''' </summary>
     Private Sub LoadDepartments()
-        Using con As New SqlConnection(SQLCLIENT_CONSTR.Replace("[server]", txtDestSql.Text).Replace("[database]", txtDestDatabase.Text))
+        Using con As New SqlConnection(DestinationConnection(SQLCLIENT_CONSTR))
             con.Open()
             Using cmd As New SqlCommand("SELECT DisplayName FROM Departments ORDER BY DisplayName", con)
                 Using rdr As SqlDataReader = cmd.ExecuteReader()
