@@ -7,17 +7,27 @@ Imports System.Data.SqlClient
 Public Module modConversion
 
     ''' <summary>
-    ''' The first column of the first row as an Integer, or 0 when there is no row or it is NULL.
+    ''' The first column of the first row, with the values as @p0, @p1, ...; Nothing when there is
+    ''' no row or it is NULL.
     ''' </summary>
-    Private Function LookupID(ByVal con As SqlConnection, ByVal sql As String, ByVal ParamArray values() As Object) As Integer
+    Private Function LookupValue(ByVal con As SqlConnection, ByVal sql As String, ByVal values() As Object) As Object
         Using cmd As New SqlCommand(sql, con)
             For i As Integer = 0 To values.Length - 1
                 cmd.Parameters.AddWithValue("@p" & i, values(i))
             Next
             Dim value As Object = cmd.ExecuteScalar()
-            If value Is Nothing OrElse IsDBNull(value) Then Return 0
-            Return CInt(value)
+            If IsDBNull(value) Then Return Nothing
+            Return value
         End Using
+    End Function
+
+    ''' <summary>
+    ''' The first column of the first row as an Integer, or 0 when there is no row or it is NULL.
+    ''' </summary>
+    Private Function LookupID(ByVal con As SqlConnection, ByVal sql As String, ByVal ParamArray values() As Object) As Integer
+        Dim value As Object = LookupValue(con, sql, values)
+        If value Is Nothing Then Return 0
+        Return CInt(value)
     End Function
 
     ''' <summary>
@@ -102,12 +112,9 @@ Public Module modConversion
     ''' The document's record date, or Date.MinValue when there is no such document.
     ''' </summary>
     Public Function GetRecordDate(ByVal con As SqlConnection, ByVal docID As Integer) As Date
-        Using cmd As New SqlCommand("SELECT RecordDateTime FROM Documents WHERE DocID = @p0", con)
-            cmd.Parameters.AddWithValue("@p0", docID)
-            Dim value As Object = cmd.ExecuteScalar()
-            If value Is Nothing OrElse IsDBNull(value) Then Return Date.MinValue
-            Return CDate(value)
-        End Using
+        Dim value As Object = LookupValue(con, "SELECT RecordDateTime FROM Documents WHERE DocID = @p0", {docID})
+        If value Is Nothing Then Return Date.MinValue
+        Return CDate(value)
     End Function
 
     Public Function GetReceiptCount(ByVal con As SqlConnection) As Integer
