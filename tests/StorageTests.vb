@@ -40,9 +40,9 @@ Public Class StorageTests
         doc.Pages = 7
         doc.PrintReturnLabel = True
         DataController.Documents.UpdateDocument(doc)
-        Dim r = Row(_db, "SELECT Pages, PrintReturnLabels FROM Documents WHERE DocID = " & doc.Id)
+        Dim r = Row(_db, "SELECT Pages, PrintReturnLabel FROM Documents WHERE DocID = " & doc.Id)
         Assert.Equal(7, r("Pages"))
-        Assert.Equal(True, r("PrintReturnLabels"))
+        Assert.Equal(True, r("PrintReturnLabel"))
     End Sub
 
     <Fact>

@@ -12,7 +12,7 @@ CREATE TABLE Documents (DocID int IDENTITY(1,1) PRIMARY KEY, DocNumber varchar(2
   ReturnCity varchar(50) NULL, ReturnState varchar(50) NULL, ReturnZip varchar(20) NULL, DateReturned datetime NULL, FileNumber varchar(50) NULL,
   CreateDateTime datetime NULL, CreatorID int NULL, LastModDateTime datetime NULL, LastModID int NULL, ReceivedFrom varchar(100) NULL,
   Paid money NULL, ReleasedBy varchar(100) NULL, Exempt bit NULL, Charged bit NULL, TitleNumber varchar(50) NULL, ValidatedDate datetime NULL,
-  eVendorID int NULL, ReceiptID int NULL, eRecorded bit NULL, PrintReturnLabel bit NULL, PrintReturnLabels bit NULL, oldDocNumber varchar(50) NULL);
+  eVendorID int NULL, ReceiptID int NULL, eRecorded bit NULL, PrintReturnLabel bit NULL, oldDocNumber varchar(50) NULL);
 
 CREATE TABLE Instruments (InstrumentID int IDENTITY(1,1) PRIMARY KEY, Name varchar(100) NOT NULL, Code varchar(50) NULL, BookTypeID int NULL,
   Party1 varchar(50) NULL, Party2 varchar(50) NULL, IsDocumentType bit NULL, Active bit NULL, CanRelease bit NULL, Restricted bit NULL,

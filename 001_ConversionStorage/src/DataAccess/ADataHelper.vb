@@ -32,9 +32,9 @@ Namespace DataAccess
         End Sub
 
         ''' <summary>
-        ''' Each read replaces the shared field with a new connection and tries to open it. The
-        ''' previous instance is not closed here, so each caller owns the connection it gets and
-        ''' must close it.
+        ''' Each read replaces the shared field with a new connection and opens it; a failure to
+        ''' open is thrown to the caller. The previous instance is not closed here, so each caller
+        ''' owns the connection it gets and must close it.
         ''' </summary>
         Protected Friend Shared ReadOnly Property Connection() As SqlConnection
             Get
@@ -42,7 +42,7 @@ Namespace DataAccess
                     _connection = New SqlConnection(_connection.ConnectionString)
                     _connection.Open()
                 Catch ex As Exception
-
+                    Throw
                 End Try
 
                 Return _connection
@@ -98,7 +98,7 @@ Namespace DataAccess
                 If reader.IsDBNull(index) Then Return 0D
                 Return reader.GetDecimal(index)
             Catch ex As Exception
-
+                Throw New Exception("A Data Error occurred on Column: " & reader.GetName(index), ex)
             End Try
         End Function
 
@@ -108,7 +108,7 @@ Namespace DataAccess
                 If reader.IsDBNull(index) Then Return 0D
                 Return reader.GetDecimal(index)
             Catch ex As Exception
-
+                Throw New Exception("A Data Error occurred on Column: " & reader.GetName(index), ex)
             End Try
 
         End Function
