@@ -83,7 +83,7 @@ Public Class FormTests
         PrepareConvert("Recorder")
         Scalar(_db, "INSERT INTO Documents (DocNumber, DepartmentID, RecordDateTime, Pages, CustomerID) VALUES ('123', 1, '2020-01-05 10:00:00', 0, 0)")
         Scalar(_db, "INSERT INTO Documents (DocNumber, DepartmentID, RecordDateTime, Pages, CustomerID) VALUES ('124', 1, '2021-02-06 00:00:00', 0, 0)")
-        For Each name As String In {"AB00123_001.tif", "AB00124_002.tif", "AB00999_001.tif"}
+        For Each name As String In {"AB00123_001.tif", "AB00124_002.tif", "AB00999_001.tif", "scan.tif"}
             File.WriteAllText(Path.Combine(_work, "img", name), name)
         Next
         Find(Of CheckBox)("chkImages").Checked = True
@@ -100,6 +100,8 @@ Public Class FormTests
         Assert.Equal(2, Scalar(_db, "SELECT Pages FROM Documents WHERE DocID = 2"))
         Assert.Equal(2, CInt(Scalar(_db, "SELECT COUNT(*) FROM Images")))
         Assert.Contains("No document found for file", Log())
+        Assert.Empty(Directory.GetFiles(Path.Combine(_work, "res"), "999-*", SearchOption.AllDirectories))
+        Assert.Contains("scan.tif", Log())
         Assert.Contains("Conversion complete.", Log())
     End Sub
 

@@ -187,7 +187,7 @@ Partial Public Class frmMain
                                             Try
                                                 File.Copy(afiImage.FullName, strFilePath & "\" & strImageFileName, True)
                                             Catch ex As Exception
-                                                WriteLogEntry("Overwriting file " & strImageFileName)
+                                                WriteLogEntry("Could not overwrite file " & strImageFileName & ": " & ex.Message)
                                             End Try
                                         Else
                                             File.Copy(afiImage.FullName, strFilePath & "\" & strImageFileName, True)
@@ -248,6 +248,7 @@ Partial Public Class frmMain
 
         End With
 
+        rdrImageInfo.Close()
         cmdSrc.Dispose()
         cmdDest.Dispose()
 
@@ -284,6 +285,8 @@ Partial Public Class frmMain
 
         '   Get a list of all images in the current directory
         Dim afiImages As FileInfo() = diImages.GetFiles("*.*", SearchOption.TopDirectoryOnly)
+        ' In name order a document's pages come in ascending order, so its highest page is last.
+        Array.Sort(afiImages, Function(a, b) String.Compare(a.Name, b.Name, StringComparison.OrdinalIgnoreCase))
         Dim afiImage As FileInfo
         For Each afiImage In afiImages
 
@@ -293,8 +296,12 @@ Partial Public Class frmMain
 
                 ' The document number lies between the first two characters and the last
                 ' underscore. For example, "AB00123_002.tif" gives "00123" and page "002". A name
-                ' with no underscore, or fewer than three characters after it, throws here and
-                ' ends the whole run.
+                ' with no underscore after its first two characters names no document: it is
+                ' logged and left.
+                If afiImage.Name.LastIndexOf("_") < 2 Then
+                    WriteLogEntry("No document number in file name " & afiImage.FullName)
+                    Continue For
+                End If
                 strDocNum = afiImage.Name.Substring(2, afiImage.Name.LastIndexOf("_") - 2)
                 ' Val drops leading zeros, so "00123" is looked up as "123". A non-numeric part
                 ' becomes "0".
@@ -321,23 +328,22 @@ Partial Public Class frmMain
                 '   Get the user-defined department
                 strDept = cboDepartments.Text
                 ' When no document matched, dtmRecordDate still holds the previous match's date,
-                ' or the Date default before any match, and the file is still copied into that
-                ' folder.
+                ' so no folder is made and the file is not copied; it is logged below.
                 strDest = strDept & "\" & Format(dtmRecordDate, "yyyy\\MMM\\dd")
                 strFilePath = strResourcePath & strDest
 
                 '   If the directory doesn't exist, create it
-                If Not Directory.Exists(strFilePath) Then
+                If intDocID > 0 AndAlso Not Directory.Exists(strFilePath) Then
                     Directory.CreateDirectory(strFilePath)
                 End If
 
-                If File.Exists(afiImage.FullName) Then
+                If intDocID > 0 AndAlso File.Exists(afiImage.FullName) Then
                     If radCopy.Checked Then
                         If File.Exists(strFilePath & "\" & strImageFileName) Then
                             Try
                                 File.Copy(afiImage.FullName, strFilePath & "\" & strImageFileName, True)
                             Catch ex As Exception
-                                WriteLogEntry("Overwriting file " & strImageFileName)
+                                WriteLogEntry("Could not overwrite file " & strImageFileName & ": " & ex.Message)
                             End Try
                         Else
                             File.Copy(afiImage.FullName, strFilePath & "\" & strImageFileName, True)
@@ -374,8 +380,8 @@ Partial Public Class frmMain
                     ' Clearing again lets the UPDATE, which embeds its values as literals, run
                     ' without leftover parameters.
                     cmdDest.Parameters.Clear()
-                    ' Pages is overwritten with this file's page number, so it equals the page
-                    ' count only if the highest page is processed last for that document.
+                    ' Pages is overwritten with this file's page number. The files are taken in name
+                    ' order, so the last one written is the document's highest page.
                     strSQL = "UPDATE Documents SET Pages = " & intPageNum & " WHERE DocID = " & intDocID
                     cmdDest.CommandText = strSQL
                     cmdDest.ExecuteNonQuery()
@@ -450,13 +456,35 @@ Partial Public Class frmMain
         Dim afiImages As FileInfo() = diImages.GetFiles("*.*", strExt03)
         Dim afiImage As FileInfo
         For Each afiImage In afiImages
+            ' A file named <doc number>_<page>, such as 123_002.tif, is page 2 of that document in
+            ' the chosen department; with no underscore it is page 1. It goes into the department's
+            ' folder for the document's record date, named as ConvertImagesGarlavio names its files.
+            strSrcFileName = Path.GetFileNameWithoutExtension(afiImage.Name)
+            strDocNum = strSrcFileName
+            intPageNo = 1
+            If strSrcFileName.Contains("_") Then
+                strDocNum = strSrcFileName.Substring(0, strSrcFileName.LastIndexOf("_"))
+                intPageNo = Val(strSrcFileName.Substring(strSrcFileName.LastIndexOf("_") + 1))
+            End If
+            intDocID = GetDocID(conDest, strDocNum, intDeptID)
+            If intDocID = 0 Then
+                WriteLogEntry("No document found for file " & afiImage.FullName)
+                Continue For
+            End If
+            strDest = strDept & "\" & Format(GetRecordDate(conDest, intDocID), "yyyy\\MMM\\dd")
+            strFilePath = strResourcePath & strDest
+            If Not Directory.Exists(strFilePath) Then
+                Directory.CreateDirectory(strFilePath)
+            End If
+            strImageFileName = strDocNum & "-" & intPageNo.ToString.PadLeft(4, "0"c) & afiImage.Extension
+
             If File.Exists(afiImage.FullName) Then
                 If radCopy.Checked Then
                     If File.Exists(strFilePath & "\" & strImageFileName) Then
                         Try
                             File.Copy(afiImage.FullName, strFilePath & "\" & strImageFileName, True)
                         Catch ex As Exception
-                            WriteLogEntry("Overwriting file " & strImageFileName)
+                            WriteLogEntry("Could not overwrite file " & strImageFileName & ": " & ex.Message)
                         End Try
                     Else
                         File.Copy(afiImage.FullName, strFilePath & "\" & strImageFileName, True)

@@ -655,7 +655,7 @@ Partial Public Class frmMain
             End If
 
             'add doc instruments with book /page data
-            docBook = Trim(CType(dr("doc_book"), String)) & String.Empty
+            docBook = Trim(dr("doc_book") & String.Empty)
             ' Any failure reading doc_page leaves the page empty, so one bad page value does not
             ' stop the run.
             Try

@@ -68,7 +68,7 @@ Partial Public Class frmMain
 
         srcCOMSelectDocument.Connection = conSrc
 
-        conSource.ConnectionString = String.Empty
+        conSource.ConnectionString = conDest.ConnectionString
         conSource.Open()
         destCMDRoles.Connection = conSource
 
@@ -143,6 +143,7 @@ Partial Public Class frmMain
         srcCOMSelectDocument.Dispose()
         destCMDRoles.Dispose()
         destCMDSelectDocData.Dispose()
+        conSource.Close()
     End Sub
 
     '************************************** CONVERTING OF LEGALS ********************************************************
@@ -186,7 +187,7 @@ Partial Public Class frmMain
         While srcReader.Read()
             Dim strDocNumber As String = String.Empty
             Dim dirtyLegals As New List(Of DirtyFieldData)
-            Dim strT As String = ""
+            Dim strT As String = "DOCID"
             Dim strDoc As String = String.Empty
             ' Each source field is read only when its column name is non-empty. Otherwise the
             ' value stays empty. DocNumber, Sort, City, Subdivision and Legal are added to the
@@ -274,7 +275,7 @@ Partial Public Class frmMain
 
             Dim strSec = ""
             Dim strSection As String = String.Empty
-            If Not IsDBNull(srcReader.Item(strSec)) Then
+            If Not String.IsNullOrEmpty(strSec) Then
                 If Not IsDBNull(srcReader.Item(strSec)) Then strSection = Trim(srcReader.Item(strSec))
 
             End If
@@ -425,7 +426,7 @@ Partial Public Class frmMain
             Dim Clean As CleanedUpLegal = LegalTextCleaner.Clean(dirtyLegals)       'cleans up the legals
             Dim nCityID As Integer = GetCityID(conDest, Clean.CityName)
             Dim nSubID As Integer = GetSubID(conDest, Clean.SubdivisionName)
-            Dim nSort As Integer
+            Dim nSort As Integer = Val(strLegal_ID)
 
             ' The status line is written before the store attempt, so it shows the row being
             ' worked on if the store fails.
@@ -588,7 +589,7 @@ Partial Public Class frmMain
             ' unplatted pass uses GetCityID and GetSubID.
             Dim nCityID As Integer = GetCityIDByCode(conDest, Clean.CityName)
             Dim nSubID As Integer = GetSubIDByCode(conDest, Clean.SubdivisionName)
-            Dim nSort As Integer
+            Dim nSort As Integer = Val(strPlattedLegal_Id)
 
             ' The status line is written before the store attempt, so it shows the row in progress
             ' if the store fails.

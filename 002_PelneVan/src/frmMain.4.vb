@@ -221,7 +221,7 @@ Partial Public Class frmMain
                         Try
                             legals.StoreLegal(lglStoredLegal)
                         Catch ex As Exception
-                            'something went wrong!
+                            WriteLogEntry(strDocNumber & "> exception occurred writing legal record: " & ex.Message)
                         End Try
                     End If
                 Next
@@ -258,7 +258,7 @@ Partial Public Class frmMain
                     Try
                         legals.StoreLegal(lglStoredLegal)
                     Catch ex As Exception
-                        'something went wrong!
+                        WriteLogEntry(strDocNumber & "> exception occurred writing legal record: " & ex.Message)
                     End Try
                 End If
             End If

@@ -86,7 +86,7 @@ Partial Public Class frmMain
             Dim strRecDate As String = String.Empty
 
             If Not IsDBNull(strDate) Then
-                If IsDate(strDate) Then
+                If IsDate(lDataRecords(strDate)) Then
                     strRecDate = DateValue(Trim(lDataRecords(strDate)))
                 Else
                     '1898-09

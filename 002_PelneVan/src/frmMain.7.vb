@@ -236,7 +236,7 @@ Partial Public Class frmMain
         While drSource.Read
 
             Dim lstDirty As New List(Of DirtyFieldData)
-            Dim sDocField As String = ""
+            Dim sDocField As String = "ReceivingNumber"
             Dim sDocNumberStripped As String = String.Empty
             If Not String.IsNullOrEmpty(sDocField) AndAlso Not IsDBNull(drSource(sDocField)) Then
                 sDocNumberStripped = Trim(drSource(sDocField))
@@ -250,7 +250,7 @@ Partial Public Class frmMain
             'get the document  by the doc number
             iDocID = modConversion.GetDocID(conDest, sDocNumberStripped, iDeptID)
 
-            Dim sPartyField As String = ""
+            Dim sPartyField As String = "GrantorName-60"
             Dim sPartyName As String = String.Empty
             If Not String.IsNullOrEmpty(sPartyField) Then
                 If Not IsDBNull(drSource(sPartyField)) Then
@@ -297,7 +297,7 @@ Partial Public Class frmMain
             grantor.SortOrder = partyClean.SortOrder
             lstParties.Add(grantor)
 
-            UpdateStatus("Converting party " & sPartyField & " for doc " & sDocNumberStripped, False)
+            UpdateStatus("Converting party " & sPartyName & " for doc " & sDocNumberStripped, False)
             If iDocID > 0 Then
                 ' The catch logs the name and continues, so one bad row does not stop the rest of
                 ' the conversion.

@@ -1169,7 +1169,9 @@ Partial Public Class frmMain
 
         Loop 'rdr
 
-        ' Only the commands are disposed. The connections belong to the caller and stay open.
+        ' The reader is closed and the commands disposed. The connections belong to the caller and
+        ' stay open.
+        rdrSrc.Close()
         cmdSrc.Dispose()
         cmdSrcPar.Dispose()
 

@@ -52,26 +52,31 @@ Partial Public Class frmMain
             ' culState and is written to the Zip column. The word before it goes into culZip and
             ' is written to the State column. What remains, minus a trailing comma, goes into
             ' culCustomer and is written to City. For that example the values are culState
-            ' "82601", culZip "WY" and culCustomer "CASPER".
-            If culCity <> "" Then
-                ' A non-empty city value needs at least one space here, because LastIndexOf
-                ' returns -1 when there is none.
+            ' "82601", culZip "WY" and culCustomer "CASPER". Each row starts from its own city
+            ' field, and a field with no space is all city.
+            culCustomer = culCity
+            culZip = ""
+            culState = ""
+            If culCity.Contains(" ") Then
                 culState = Trim(culCity.Substring(culCity.LastIndexOf(" "), _
                                       culCity.Length - culCity.LastIndexOf(" "))
                                 )
                 culCity = Trim(culCity.Substring(0, culCity.Length - culState.Length)) & ""
 
                 If culState.Length > 5 Then
-                    If Not culState.Contains("-") Then
+                    If culState.Length = 9 AndAlso IsNumeric(culState) Then
                         ' Nine digits with no dash are split five and four, so "123456789" becomes
                         ' "12345-6789".
                         culState = Strings.Left(culState, 5) & "-" & Strings.Right(culState, 4)
                     End If
                 End If
 
-                culZip = UCase(Trim(culCity.Substring(culCity.LastIndexOf(" "), _
-                                    culCity.Length - culCity.LastIndexOf(" "))
-                             ))
+                ' What remains has a state word only when it still holds a space.
+                If culCity.Contains(" ") Then
+                    culZip = UCase(Trim(culCity.Substring(culCity.LastIndexOf(" "), _
+                                        culCity.Length - culCity.LastIndexOf(" "))
+                                 ))
+                End If
 
                 ' A second word longer than two characters is logged and blanked, so it stays in
                 ' the city text instead of being split off as a state.
@@ -227,7 +232,7 @@ Partial Public Class frmMain
             If paID <> 0 Then
                 'only import a new address if it has something in it and we are not dealing with parties
                 'with poorly formatted guarantors exported by W2F
-                If ((addr1 & addr2 & city & state <> "") And ((zip <> "") Or (zip <> "00000-0000"))) Then
+                If ((addr1 & addr2 & city & state <> "") And ((zip <> "") And (zip <> "00000-0000"))) Then
 
                     sSQL = "INSERT INTO PartyAddresses " & _
                             "([PartyID], [Address1], [Address2], [City], [State], [Zip]) " & _
@@ -240,11 +245,11 @@ Partial Public Class frmMain
 
                     cmdDest.CommandText = sSQL
 
-                    ' A failed insert is dropped without logging, and the loop moves on to the
-                    ' next row.
+                    ' A failed insert is logged, and the loop moves on to the next row.
                     Try
                         cmdDest.ExecuteNonQuery()
                     Catch ex As Exception
+                        WriteLogEntry("Document " & docNumber & "> exception occurred writing party address: " & ex.Message)
                     End Try
 
                 End If
@@ -342,8 +347,10 @@ Partial Public Class frmMain
             sortOrder = sortOrder + 1
 
             ' Only index lines that start with a digit are treated as related-document references.
-            ' The number is the text before the first space.
+            ' The number is the text before the first space, or the whole line when it has none.
             If IsNumeric(Strings.Left(relDoc, 1)) Then
+                docID2 = 0
+                relDocNumber = relDoc
                 If relDoc.Contains(" ") Then
                     relDocNumber = relDoc.Substring(0, relDoc.IndexOf(" "))
                 End If
@@ -542,6 +549,7 @@ Partial Public Class frmMain
 
         End While
 
+        rdr.Close()
         cmdDest.Dispose()
         cmdSrc.Dispose()
     End Sub
@@ -668,6 +676,8 @@ Partial Public Class frmMain
                 If Not File.Exists(imgSourcePath & "\" & textFileName) Then
                     fe.CopyTo(imgSourcePath & "\" & textFileName)
                 End If
+                ' The text driver takes the column layout from schema.ini beside the text file.
+                File.WriteAllText(imgSourcePath & "schema.ini", rSet)
 
                 sSQL = "SELECT * FROM " & textFileName & ""
 
@@ -702,6 +712,11 @@ Partial Public Class frmMain
                         ' A Created value in yyyymmdd form is rewritten as yyyy-mm-dd so DateValue
                         ' can parse it.
                         fileCreated = Strings.Left(fileCreated, 4) & "-" & fileCreated.Substring(4, 2) & "-" & Strings.Right(fileCreated, 2)
+                    Else
+                        ' With no date there is no folder for the page: it is logged and left.
+                        WriteLogEntry(imageName & " has no Created date in " & fe.Name & "; image not converted.")
+                        lastDocNumber = docNumber
+                        Continue For
                     End If
 
                     createdDate = DateValue(fileCreated)
