@@ -12,7 +12,7 @@ Partial Public Class frmMain
 
 #End Region
 
-#Region "File 7"
+#Region "City and TRS Legals"
 
     ''' <summary>
     ''' Converts each subbrow.dbf row into one or more platted legals (lot/block/subdivision) on the
