@@ -534,7 +534,7 @@ Partial Public Class frmMain
                 receiptRecord.ReceiptNumber = receiptNumber
                 receiptRecord.ReceiptDateTime = cleanDoc.RecordDateTime
                 receiptRecord.Memo = String.Empty
-                receiptRecord.CustomeriD = customerID
+                receiptRecord.CustomerID = customerID
                 receiptRecord.CustomerName = String.Empty
                 receiptRecord.Amount = totalReceipt
 

@@ -295,7 +295,7 @@ Partial Public Class frmMain
             NewMarriageLicense.MarriageLocation = String.Empty
             NewMarriageLicense.CeremonyCity = drCleanedUpData.CeremonyCity
             NewMarriageLicense.CeremonyState = drCleanedUpData.CeremonyState
-            NewMarriageLicense.RecordeByTitle = String.Empty
+            NewMarriageLicense.RecordedByTitle = String.Empty
             NewMarriageLicense.MarriageDate = drCleanedUpData.MarriageDate
             NewMarriageLicense.ResidenceStreet = drCleanedUpData.ResidenceStreet
             NewMarriageLicense.ResidenceCity = drCleanedUpData.ResidenceCity
@@ -607,7 +607,7 @@ Partial Public Class frmMain
             FemaleParty.LastName = If(String.IsNullOrEmpty(drCleanedUpFemale.PrevLastName), drCleanedUpFemale.AltLastName, drCleanedUpFemale.PrevLastName)
             FemaleParty.FirstName = If(String.IsNullOrEmpty(drCleanedUpFemale.PrevFirstName), drCleanedUpFemale.AltFirstName, drCleanedUpFemale.PrevFirstName)
             FemaleParty.MiddleName = If(String.IsNullOrEmpty(drCleanedUpFemale.PrevMiddleName), drCleanedUpFemale.AltMiddleName, drCleanedUpFemale.PrevMiddleName)
-            FemaleParty.MarrigeCount = drCleanedUpFemale.MarriageCount
+            FemaleParty.MarriageCount = drCleanedUpFemale.MarriageCount
             ' Fields with no source column are filled with empty strings or 0 rather than left
             ' unset.
             FemaleParty.CourtType = String.Empty
@@ -995,7 +995,7 @@ Partial Public Class frmMain
             MaleParty.LastName = If(String.IsNullOrEmpty(drCleanedUpMaleParty.PrevLastName), drCleanedUpMaleParty.AltLastName, drCleanedUpMaleParty.PrevLastName)
             MaleParty.FirstName = If(String.IsNullOrEmpty(drCleanedUpMaleParty.PrevFirstName), drCleanedUpMaleParty.AltFirstName, drCleanedUpMaleParty.PrevFirstName)
             MaleParty.MiddleName = If(String.IsNullOrEmpty(drCleanedUpMaleParty.PrevMiddleName), drCleanedUpMaleParty.AltMiddleName, drCleanedUpMaleParty.PrevMiddleName)
-            MaleParty.MarrigeCount = drCleanedUpMaleParty.MarriageCount
+            MaleParty.MarriageCount = drCleanedUpMaleParty.MarriageCount
             MaleParty.CourtType = String.Empty
             MaleParty.ResidenceCounty = drCleanedUpMaleParty.County
             MaleParty.BirthPlace = drCleanedUpMaleParty.BirthPlace

@@ -39,9 +39,9 @@ Public Class LookupByCodeTests
     <Fact>
     Public Sub ReceiptIsFoundByItsNumber()
         Dim provider As New ReceiptProvider(_db)
-        provider.StoreReceipt(New Receipt With {.ReceiptNumber = "CO'000001", .ReceiptDateTime = #5/6/2019#, .CustomeriD = 8, .CustomerName = "ACME", .eVendorID = 3})
+        provider.StoreReceipt(New Receipt With {.ReceiptNumber = "CO'000001", .ReceiptDateTime = #5/6/2019#, .CustomerID = 8, .CustomerName = "ACME", .eVendorID = 3})
         Dim found As Receipt = provider.GetReceiptByCode("CO'000001")
-        Assert.Equal(8, found.CustomeriD)
+        Assert.Equal(8, found.CustomerID)
         Assert.Equal("ACME", found.CustomerName)
         Assert.Equal(#5/6/2019#, found.ReceiptDateTime.Value)
         Assert.Equal(3, found.eVendorID)

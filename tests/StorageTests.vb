@@ -75,7 +75,7 @@ Public Class StorageTests
 
     <Fact>
     Public Sub StoresAReceipt()
-        DataController.receipt.StoreReceipt(New Receipt With {.ReceiptNumber = "CO000001", .ReceiptDateTime = #5/6/2019#, .CustomeriD = 8, .CustomerName = "ACME"})
+        DataController.receipt.StoreReceipt(New Receipt With {.ReceiptNumber = "CO000001", .ReceiptDateTime = #5/6/2019#, .CustomerID = 8, .CustomerName = "ACME"})
         Dim r = Row(_db, "SELECT * FROM Receipts")
         Assert.Equal(8, r("CustomerID"))
         Assert.Equal(#5/6/2019#, r("ReceiptDateTime"))
@@ -135,7 +135,7 @@ Public Class StorageTests
     <Fact>
     Public Sub StoresRelatedDocs()
         Dim provider As New RelatedDocProvider(_db)
-        provider.StoreRelatedDoc(New RelatedDocument With {.DocID = 2, .RelatedDocNumber = "99", .PartialRelase = True})
+        provider.StoreRelatedDoc(New RelatedDocument With {.DocID = 2, .RelatedDocNumber = "99", .PartialRelease = True})
         Dim r = Row(_db, "SELECT * FROM RelatedDocs")
         Assert.Equal(DBNull.Value, r("RelatedDocID"))
         Assert.Equal(True, r("PartialRelease"))
@@ -185,7 +185,7 @@ Public Class StorageTests
     <Fact>
     Public Sub StoresAssessorNumbers()
         Dim provider As New AssessorNumberProvider(_db)
-        provider.StoreAssessorNumbers(New List(Of AssessorNumber) From {New AssessorNumber With {.DocID = 3, .a = "12-345"}})
+        provider.StoreAssessorNumbers(New List(Of AssessorNumber) From {New AssessorNumber With {.DocID = 3, .Number = "12-345"}})
         Assert.Equal("12-345", Scalar(_db, "SELECT AssessorNumber FROM AssessorNumbers WHERE DocID = 3"))
     End Sub
 
@@ -199,7 +199,7 @@ Public Class StorageTests
     Public Sub StoresMarriageLicensesPartiesAndParents()
         DataController.MarriageLicense.StoreLicenses(New List(Of MarriageLicense) From {New MarriageLicense With {
             .LicenseNumber = "ML1", .ApplicationDate = #2/3/2010#, .IssuedByTitle = "", .IssuedByCounty = "Lewis", .CeremonyType = "Civil", .HowRelated = "",
-            .CeremonyCounty = "Lewis", .MarriageLocation = "", .CeremonyCity = "Helena", .RecordeByTitle = "", .ResidenceStreet = "", .ResidenceCity = "",
+            .CeremonyCounty = "Lewis", .MarriageLocation = "", .CeremonyCity = "Helena", .RecordedByTitle = "", .ResidenceStreet = "", .ResidenceCity = "",
             .ResidenceState = 26, .ResidenceZip = ""}})
         Dim licenseID As Integer = CInt(Scalar(_db, "SELECT IDENT_CURRENT('MarriageLicenses')"))
         Assert.Equal("ML1", Scalar(_db, "SELECT LicenseNumber FROM MarriageLicenses WHERE LicenseID = " & licenseID))
@@ -207,7 +207,7 @@ Public Class StorageTests
         DataController.MarriageParty.StoreMarriageParties(New List(Of MarriageParty) From {New MarriageParty With {
             .LicenseID = licenseID, .Type = 2, .FirstName = "Ann", .MiddleName = "", .LastName = "Lee", .MaidenName = "", .SSN = "", .Street = "", .City = "",
             .Zip = "", .BirthPlace = "", .CourtType = "", .PreviousMarriageLocation = "", .ProofDescription = "", .BirthName = "", .ResidenceCounty = "Lewis",
-            .AltFirstName = "", .AltMiddleName = "", .AltLastName = "", .FelonyLocation = "", .HasFelonyConviction = True, .MarrigeCount = 2}})
+            .AltFirstName = "", .AltMiddleName = "", .AltLastName = "", .FelonyLocation = "", .HasFelonyConviction = True, .MarriageCount = 2}})
         Dim r = Row(_db, "SELECT * FROM MarriageParties WHERE LicenseID = " & licenseID)
         Assert.Equal(2, r("MarriageCount"))
         Assert.Equal(True, r("HasFelonyConviction"))

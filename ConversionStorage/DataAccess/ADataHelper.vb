@@ -288,7 +288,7 @@ Namespace DataAccess
         End Function
 #End Region
 
-#Region "GetSingleTimeQuery(Of T)"
+#Region "GetSingleItemQuery(Of T)"
         Protected Overloads Function GetSingleItemQuery(Of T)(ByVal query As String, ByVal objectCreator As GetObjectFromReader(Of T), ByVal parameters As List(Of IDbDataParameter)) As T
             Return getSingleRowQuery(Of T)(query, objectCreator, parameters)
         End Function

@@ -22,12 +22,12 @@ Public Class AssessorNumberProvider : Inherits AAssessorNumberProvider
 
     ''' <summary>
     ''' Parameter names must match the placeholders in the INSERT text. The assessor value comes
-    ''' from member a.
+    ''' from its Number.
     ''' </summary>
     Private Function parameters(ByVal assessorNumber As AssessorNumber) As List(Of IDbDataParameter)
         Dim params As New List(Of IDbDataParameter)
         params.Add(New Parameter("@DocID", assessorNumber.DocID))
-        params.Add(New Parameter("@AssessorNumber", assessorNumber.a))
+        params.Add(New Parameter("@AssessorNumber", assessorNumber.Number))
         params.Add(New Parameter("@FromReceipt", assessorNumber.FromReceipt))
         Return params
     End Function

@@ -48,8 +48,8 @@ Namespace DataAccess
             pars.Add(New Parameter("@Twp", legal.Twp))
             pars.Add(New Parameter("@Rge", legal.Rge))
             pars.Add(New Parameter("@Sec", legal.Sec))
-            ' @Legal is filled from LegalT, and @Sort from LegalSort.
-            pars.Add(New Parameter("@Legal", legal.LegalT))
+            ' @Sort is filled from LegalSort.
+            pars.Add(New Parameter("@Legal", legal.Legal))
             ' Only an exact zero becomes NULL, and negative values are kept, so 0 stores NULL and
             ' -5 stores -5.
             pars.Add(New Parameter("@LegalCompare", If(legal.LegalCompare <> 0, legal.LegalCompare, System.Data.SqlTypes.SqlInt64.Null)))

@@ -53,8 +53,7 @@ Namespace DataAccess
             pars.Add(New Parameter("@MarriageLocation", marriagelicense.MarriageLocation))
             pars.Add(New Parameter("@CeremonyCity", marriagelicense.CeremonyCity))
             pars.Add(New Parameter("@RecordedDate", If(marriagelicense.RecordedDate.HasValue, marriagelicense.RecordedDate, System.Data.SqlTypes.SqlDateTime.Null)))
-            ' The @RecordedByTitle placeholder is filled from the RecordeByTitle property.
-            pars.Add(New Parameter("@RecordedByTitle", marriagelicense.RecordeByTitle))
+            pars.Add(New Parameter("@RecordedByTitle", marriagelicense.RecordedByTitle))
             pars.Add(New Parameter("@ResidenceStreet", marriagelicense.ResidenceStreet))
             pars.Add(New Parameter("@ResidenceCity", marriagelicense.ResidenceCity))
             pars.Add(New Parameter("@ResidenceState", marriagelicense.ResidenceState))

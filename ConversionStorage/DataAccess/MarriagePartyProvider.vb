@@ -62,8 +62,7 @@ Namespace DataAccess
             pars.Add(New Parameter("@BirthName", marriageparty.BirthName))
             pars.Add(New Parameter("@County", marriageparty.ResidenceCounty))
             pars.Add(New Parameter("@RaceID", marriageparty.RaceID))
-            ' Filled from the MarrigeCount property.
-            pars.Add(New Parameter("@MarriageCount", marriageparty.MarrigeCount))
+            pars.Add(New Parameter("@MarriageCount", marriageparty.MarriageCount))
             pars.Add(New Parameter("@AltFirstName", marriageparty.AltFirstName))
             pars.Add(New Parameter("@AltMiddleName", marriageparty.AltMiddleName))
             pars.Add(New Parameter("@AltLastName", marriageparty.AltLastName))

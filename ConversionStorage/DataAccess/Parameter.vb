@@ -139,7 +139,7 @@ Namespace DataAccess
             End Set
         End Property
 
-#Region "Private Variables"
+#Region "Precision, Scale and Size"
         ''' <summary>
         ''' A precision of 0 counts as unset and the getter throws.
         ''' </summary>

@@ -1,11 +1,11 @@
 Namespace Domain
     ''' <summary>
-    ''' One assessor (parcel) number of a document (AssessorNumbers). The member a holds the number.
+    ''' One assessor (parcel) number of a document (AssessorNumbers).
     ''' </summary>
     Public Class AssessorNumber
 
         Public Property DocID As Integer
-        Public Property a As String = String.Empty
+        Public Property Number As String = String.Empty
         Public Property FromReceipt As Boolean
 
     End Class

@@ -10,10 +10,7 @@ Namespace Domain
         Public Sub New()
         End Sub
 
-        ''' <summary>
-        ''' VB names are not case-sensitive, so the _id used by Id below is this same field.
-        ''' </summary>
-        Private _Id As Integer
+        Private _id As Integer
 		Public Property Id() As Integer
 			Get
 				Return _id

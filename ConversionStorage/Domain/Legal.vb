@@ -104,18 +104,6 @@ Namespace Domain
         End Property
 
         ''' <summary>
-        ''' The same text as Legal, under the name LegalProvider binds to the Legal column.
-        ''' </summary>
-        Public Property LegalT() As String
-            Get
-                Return _legal
-            End Get
-            Set(ByVal value As String)
-                _legal = value
-            End Set
-        End Property
-
-        ''' <summary>
         ''' No initializer, so LegalCompare reads Nothing until a value is set. A later Nothing
         ''' assignment is ignored and the old value stays.
         ''' </summary>

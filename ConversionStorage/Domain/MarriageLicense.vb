@@ -173,16 +173,13 @@ Namespace Domain
             End Set
         End Property
 
-        ''' <summary>
-        ''' The field is spelled _cermonyCity, while the property is CeremonyCity.
-        ''' </summary>
-        Private _cermonyCity As String
+        Private _ceremonyCity As String
         Public Property CeremonyCity() As String
             Get
-                Return _cermonyCity
+                Return _ceremonyCity
             End Get
             Set(ByVal value As String)
-                _cermonyCity = value
+                _ceremonyCity = value
             End Set
         End Property
 
@@ -291,13 +288,13 @@ Namespace Domain
             End Set
         End Property
 
-        Private _hadCounciling As Boolean
-        Public Property HadCounciling() As Boolean
+        Private _hadCounseling As Boolean
+        Public Property HadCounseling() As Boolean
             Get
-                Return _hadCounciling
+                Return _hadCounseling
             End Get
             Set(ByVal value As Boolean)
-                _hadCounciling = value
+                _hadCounseling = value
             End Set
         End Property
 
@@ -357,17 +354,13 @@ Namespace Domain
             End Set
         End Property
 
-        ''' <summary>
-        ''' The property is named RecordeByTitle as it stands, and callers binding by name must use
-        ''' that spelling.
-        ''' </summary>
-        Private _recordeByTitle As String
-        Public Property RecordeByTitle() As String
+        Private _recordedByTitle As String
+        Public Property RecordedByTitle() As String
             Get
-                Return _recordeByTitle
+                Return _recordedByTitle
             End Get
             Set(ByVal value As String)
-                _recordeByTitle = value
+                _recordedByTitle = value
             End Set
         End Property
 

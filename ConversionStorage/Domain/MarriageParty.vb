@@ -316,16 +316,13 @@ Namespace Domain
             End Set
         End Property
 
-        ''' <summary>
-        ''' The field is spelled _martitalStatusID, behind the property MaritalStatusID.
-        ''' </summary>
-        Private _martitalStatusID As Integer
+        Private _maritalStatusID As Integer
         Public Property MaritalStatusID() As Integer
             Get
-                Return _martitalStatusID
+                Return _maritalStatusID
             End Get
             Set(ByVal value As Integer)
-                _martitalStatusID = value
+                _maritalStatusID = value
             End Set
         End Property
 
@@ -339,12 +336,8 @@ Namespace Domain
             End Set
         End Property
 
-        ''' <summary>
-        ''' The property is spelled MarrigeCount over the field _marriageCount. Bindings by name
-        ''' must use the property spelling.
-        ''' </summary>
         Private _marriageCount As Integer
-        Public Property MarrigeCount() As Integer
+        Public Property MarriageCount() As Integer
             Get
                 Return _marriageCount
             End Get

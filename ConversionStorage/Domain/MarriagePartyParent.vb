@@ -18,13 +18,13 @@ Namespace Domain
 			End Set
 		End Property
 
-        Private _partyiD As Integer
+        Private _partyID As Integer
 		Public Property PartyID() As Integer
 			Get
-				Return _partyiD
+				Return _partyID
 			End Get
 			Set(ByVal value As Integer)
-				_partyiD = value
+				_partyID = value
 			End Set
 		End Property
 

@@ -11,7 +11,7 @@ Namespace Domain
         Public Property UserID As Integer
         Public Property ReceiptDateTime As Date?
         Public Property Memo As String = String.Empty
-        Public Property CustomeriD As Integer
+        Public Property CustomerID As Integer
         Public Property CustomerName As String = String.Empty
         Public Property CustomerAdd1 As String = String.Empty
         Public Property CustomerAdd2 As String = String.Empty

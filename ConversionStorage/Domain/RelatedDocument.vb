@@ -1,6 +1,6 @@
 Namespace Domain
     ''' <summary>
-    ''' A link from one document to another (RelatedDocs). PartialRelase is stored as PartialRelease.
+    ''' A link from one document to another (RelatedDocs).
     ''' </summary>
     Public Class RelatedDocument
 
@@ -10,7 +10,7 @@ Namespace Domain
         Public Property RelatedDocNumber As String = String.Empty
         Public Property RelatedBook As String = String.Empty
         Public Property RelatedPage As String = String.Empty
-        Public Property PartialRelase As Boolean
+        Public Property PartialRelease As Boolean
         Public Property FullRelease As Boolean
         Public Property Released As Boolean
         Public Property SortOrder As Integer?
