@@ -56,7 +56,7 @@ Partial Public Class frmMain
         Dim dtmModified As DateTime
         Dim strNotes As String
         Dim eventLogs As List(Of EventLog)
-        Dim eventID As EventLog
+        Dim convertedEvent As EventLog
         Dim createEvent As EventLog
         Dim strBook As String
         Dim strPage As String
@@ -66,7 +66,7 @@ Partial Public Class frmMain
         Dim instStore As Instrument
         Dim party As Party
         Dim parties As List(Of Party)
-        Dim partyBuyer As Party
+        Dim partyGrantee As Party
         Dim partySeller As Party
 
         Do While lDataRecords.Read()
@@ -199,15 +199,15 @@ Partial Public Class frmMain
 
             ' write an event log entry
             eventLogs = New List(Of EventLog)
-            eventID = New EventLog()
-            eventID.Title = "Converted"
-            eventID.Details = "Document " + strDocNum + " was converted into Document Pro."
-            eventID.ItemType = 2
-            eventID.EventDateTime = Now.ToLongTimeString + " " + Now.ToShortDateString
-            eventID.UserID = 1
-            eventID.ItemID = nDocID
-            eventID.WorkStation = GetMachineName()
-            eventLogs.Add(eventID)
+            convertedEvent = New EventLog()
+            convertedEvent.Title = "Converted"
+            convertedEvent.Details = "Document " + strDocNum + " was converted into Document Pro."
+            convertedEvent.ItemType = 2
+            convertedEvent.EventDateTime = Now.ToLongTimeString + " " + Now.ToShortDateString
+            convertedEvent.UserID = 1
+            convertedEvent.ItemID = nDocID
+            convertedEvent.WorkStation = GetMachineName()
+            eventLogs.Add(convertedEvent)
 
             createEvent = New EventLog()
             createEvent.Title = "Created"
@@ -314,12 +314,12 @@ Partial Public Class frmMain
             ' Grantees are type 2 and are collected, then stored together after the mother is
             ' added.
             If Not String.IsNullOrEmpty(strGrantee) Then
-                partyBuyer = New Party()
-                partyBuyer.DocumentID = nDocID
-                partyBuyer.PartyName = strGrantee
-                partyBuyer.PartyType = 2
-                partyBuyer.SortOrder = nOrderID
-                parties.Add(partyBuyer)
+                partyGrantee = New Party()
+                partyGrantee.DocumentID = nDocID
+                partyGrantee.PartyName = strGrantee
+                partyGrantee.PartyType = 2
+                partyGrantee.SortOrder = nOrderID
+                parties.Add(partyGrantee)
 
                 ' Advanced only when a father was added, so the mother never leaves a gap in the
                 ' order.
@@ -348,12 +348,12 @@ Partial Public Class frmMain
             End If
 
             If Not String.IsNullOrEmpty(strGrantee) Then
-                partyBuyer = New Party()
-                partyBuyer.DocumentID = nDocID
-                partyBuyer.PartyName = strGrantee
-                partyBuyer.PartyType = 2
-                partyBuyer.SortOrder = nOrderID
-                parties.Add(partyBuyer)
+                partyGrantee = New Party()
+                partyGrantee.DocumentID = nDocID
+                partyGrantee.PartyName = strGrantee
+                partyGrantee.PartyType = 2
+                partyGrantee.SortOrder = nOrderID
+                parties.Add(partyGrantee)
             End If
 
             ' When both parents' names are empty, no grantee rows are written.

@@ -21,8 +21,8 @@ Partial Public Class frmMain
     ''' </summary>
     Public Sub ConvertCityLegals(ByVal conSrc As OleDb.OleDbConnection, ByVal conDest As SqlConnection)
 
-        Dim dcdConnection As New OleDb.OleDbCommand
-        Dim dcdSaveConnection As New SqlCommand
+        Dim cmdSrc As New OleDb.OleDbCommand
+        Dim cmdDest As New SqlCommand
         Dim daAdapter As New OleDb.OleDbDataAdapter
         Dim drReader As OleDb.OleDbDataReader
         Dim dtTable As New DataTable
@@ -41,7 +41,7 @@ Partial Public Class frmMain
             strWhere = "WHERE doc_numb > ? "
             ' Val reads leading digits only, so text like "A12" becomes 0 and every positive
             ' document number passes.
-            dcdConnection.Parameters.AddWithValue("@startWith", Val(startWith))
+            cmdSrc.Parameters.AddWithValue("@startWith", Val(startWith))
         Else
             ' With no start number, zero and negative document numbers are skipped here, while
             ' ConvertTRSLegals skips only zero.
@@ -49,15 +49,15 @@ Partial Public Class frmMain
         End If
 
         'setup the scema command SQL 
-        dcdConnection.Connection = conSrc
-        dcdSaveConnection.Connection = conDest
+        cmdSrc.Connection = conSrc
+        cmdDest.Connection = conDest
 
         'setup the final SQL statement
         strFullSQL = "SELECT * FROM subbrow.dbf " & strWhere & " ORDER BY doc_numb"
-        dcdConnection.CommandText = strFullSQL
+        cmdSrc.CommandText = strFullSQL
 
         'get records
-        drReader = dcdConnection.ExecuteReader
+        drReader = cmdSrc.ExecuteReader
 
         Do While drReader.Read
             Dim intDocID As Integer
@@ -270,8 +270,8 @@ Partial Public Class frmMain
         drReader.Close()
 
         ' Only the commands are disposed; the caller keeps ownership of both connections.
-        dcdSaveConnection.Dispose()
-        dcdConnection.Dispose()
+        cmdDest.Dispose()
+        cmdSrc.Dispose()
 
     End Sub
 
@@ -282,8 +282,8 @@ Partial Public Class frmMain
     ''' </summary>
     Public Sub ConvertTRSLegals(ByVal conSrc As OleDb.OleDbConnection, ByVal conDest As SqlConnection)
 
-        Dim dcdConnection As New OleDb.OleDbCommand
-        Dim dcdSaveConnection As New SqlCommand
+        Dim cmdSrc As New OleDb.OleDbCommand
+        Dim cmdDest As New SqlCommand
         Dim daAdapter As New OleDb.OleDbDataAdapter
         Dim drReader As OleDb.OleDbDataReader
         Dim dtTable As New DataTable
@@ -297,7 +297,7 @@ Partial Public Class frmMain
         'build the WHERE clause
         If Not String.IsNullOrEmpty(startWith) Then
             strWhere = "WHERE doc_numb > ? "
-            dcdConnection.Parameters.AddWithValue("@startWith", Val(startWith))
+            cmdSrc.Parameters.AddWithValue("@startWith", Val(startWith))
         Else
             ' Unlike the platted conversion, negative document numbers are included when no start
             ' number is given.
@@ -305,15 +305,15 @@ Partial Public Class frmMain
         End If
 
         'setup the scema command SQL 
-        dcdConnection.Connection = conSrc
-        dcdSaveConnection.Connection = conDest
+        cmdSrc.Connection = conSrc
+        cmdDest.Connection = conDest
 
         'setup the final SQL statement
         strFullSQL = "SELECT * FROM townbrow.dbf " & strWhere & " order by doc_numb"
-        dcdConnection.CommandText = strFullSQL
+        cmdSrc.CommandText = strFullSQL
 
         'get records
-        drReader = dcdConnection.ExecuteReader
+        drReader = cmdSrc.ExecuteReader
 
         Do While drReader.Read
             ' The FieldName values given below match the properties read back from the cleaned
@@ -567,8 +567,8 @@ Partial Public Class frmMain
 
         drReader.Close()
 
-        dcdSaveConnection.Dispose()
-        dcdConnection.Dispose()
+        cmdDest.Dispose()
+        cmdSrc.Dispose()
 
     End Sub
 

@@ -23,9 +23,9 @@ Partial Public Class frmMain
         Dim culAddr1 As String
         Dim culAddr2 As String
         Dim culCity As String
-        Dim culState As String
         Dim culZip As String
-        Dim culCustomer As String
+        Dim culState As String
+        Dim culCityName As String
         Dim culDeliverTo As String
         Dim culCharge As Integer
         Dim culCustID As String
@@ -48,49 +48,47 @@ Partial Public Class frmMain
             culCharge = rdr("charge")
             culCustID = Trim(rdr("cust_numb")) & ""
 
-            ' A city field is expected to look like "CASPER, WY 82601". Its last word goes into
-            ' culState and is written to the Zip column. The word before it goes into culZip and
-            ' is written to the State column. What remains, minus a trailing comma, goes into
-            ' culCustomer and is written to City. For that example the values are culState
-            ' "82601", culZip "WY" and culCustomer "CASPER". Each row starts from its own city
-            ' field, and a field with no space is all city.
-            culCustomer = culCity
-            culZip = ""
+            ' A city field is expected to look like "CASPER, WY 82601": its last word is the zip,
+            ' the word before it the state, and what remains, minus a trailing comma, the city, so
+            ' culZip "82601", culState "WY" and culCityName "CASPER". Each row starts from its own
+            ' city field, and a field with no space is all city.
+            culCityName = culCity
             culState = ""
+            culZip = ""
             If culCity.Contains(" ") Then
-                culState = Trim(culCity.Substring(culCity.LastIndexOf(" "), _
+                culZip = Trim(culCity.Substring(culCity.LastIndexOf(" "), _
                                       culCity.Length - culCity.LastIndexOf(" "))
                                 )
-                culCity = Trim(culCity.Substring(0, culCity.Length - culState.Length)) & ""
+                culCity = Trim(culCity.Substring(0, culCity.Length - culZip.Length)) & ""
 
-                If culState.Length > 5 Then
-                    If culState.Length = 9 AndAlso IsNumeric(culState) Then
+                If culZip.Length > 5 Then
+                    If culZip.Length = 9 AndAlso IsNumeric(culZip) Then
                         ' Nine digits with no dash are split five and four, so "123456789" becomes
                         ' "12345-6789".
-                        culState = Strings.Left(culState, 5) & "-" & Strings.Right(culState, 4)
+                        culZip = Strings.Left(culZip, 5) & "-" & Strings.Right(culZip, 4)
                     End If
                 End If
 
                 ' What remains has a state word only when it still holds a space.
                 If culCity.Contains(" ") Then
-                    culZip = UCase(Trim(culCity.Substring(culCity.LastIndexOf(" "), _
+                    culState = UCase(Trim(culCity.Substring(culCity.LastIndexOf(" "), _
                                         culCity.Length - culCity.LastIndexOf(" "))
                                  ))
                 End If
 
                 ' A second word longer than two characters is logged and blanked, so it stays in
                 ' the city text instead of being split off as a state.
-                If culZip.Length > 2 Then
-                    WriteLogEntry("Invalid state " & culZip & " found in city field " & culCity)
-                    culZip = ""
+                If culState.Length > 2 Then
+                    WriteLogEntry("Invalid state " & culState & " found in city field " & culCity)
+                    culState = ""
                 End If
 
-                culCity = Trim(culCity.Substring(0, culCity.Length - culZip.Length)) & ""
+                culCity = Trim(culCity.Substring(0, culCity.Length - culState.Length)) & ""
 
                 If culCity.EndsWith(",") Then
-                    culCustomer = culCity.Substring(0, culCity.Length - 1)
+                    culCityName = culCity.Substring(0, culCity.Length - 1)
                 Else
-                    culCustomer = culCity
+                    culCityName = culCity
                 End If
             End If
 
@@ -104,9 +102,9 @@ Partial Public Class frmMain
                    "VALUES ('" & SqlSafe(culDeliverTo) & "', " & _
                         "'" & SqlSafe(culAddr1) & "', " & _
                         "'" & SqlSafe(culAddr2) & "', " & _
-                        "'" & SqlSafe(culCustomer) & "', " & _
-                        "'" & SqlSafe(culZip) & "', " & _
+                        "'" & SqlSafe(culCityName) & "', " & _
                         "'" & SqlSafe(culState) & "', " & _
+                        "'" & SqlSafe(culZip) & "', " & _
                         IIf(culCharge = 0, 0, 1) & ", " & _
                         IIf(culCharge = 0, 1, 0) & ", " & _
                         "1, " & _
@@ -125,9 +123,9 @@ Partial Public Class frmMain
                    "VALUES ('" & SqlSafe(culDeliverTo) & "', '" & _
                        SqlSafe(culAddr1) & "', '" & _
                        SqlSafe(culAddr2) & "', '" & _
-                       SqlSafe(culCustomer) & "', '" & _
-                       SqlSafe(culZip) & "', '" & _
+                       SqlSafe(culCityName) & "', '" & _
                        SqlSafe(culState) & "', '" & _
+                       SqlSafe(culZip) & "', '" & _
                        SqlSafe(culCustID) & "')"
 
             cmdDest.CommandText = sSQL
@@ -581,7 +579,7 @@ Partial Public Class frmMain
         Dim imgDestPath As String
         Dim dataFilePath As String
         Dim textFilePath As String
-        Dim rSet As String
+        Dim schemaIni As String
         Dim fileCreated As String
         Dim createdDate As Date
         Dim headerFQN As String
@@ -595,7 +593,7 @@ Partial Public Class frmMain
         Dim fNewName As FileInfo
         Dim img As ConversionStorage.Domain.Image
         Dim relDir As String
-        Dim srcDir As String
+        Dim destDir As String
         Dim nbrImages As String
         Dim imgDirInfo As DirectoryInfo
 
@@ -646,7 +644,7 @@ Partial Public Class frmMain
                 ' The name is cut at the first dot, so "ABC.000" becomes "ABC.txt".
                 textFileName = Strings.Left(textFileName, textFileName.IndexOf(".") + 1) & "txt"
 
-                rSet = _
+                schemaIni = _
                     "[" & textFileName & "]" & vbCrLf & _
                     "Format=Delimited(,)" & vbCrLf & _
                     "TextDelimiter=""" & vbCrLf & _
@@ -677,7 +675,7 @@ Partial Public Class frmMain
                     fe.CopyTo(imgSourcePath & "\" & textFileName)
                 End If
                 ' The text driver takes the column layout from schema.ini beside the text file.
-                File.WriteAllText(imgSourcePath & "schema.ini", rSet)
+                File.WriteAllText(imgSourcePath & "schema.ini", schemaIni)
 
                 sSQL = "SELECT * FROM " & textFileName & ""
 
@@ -725,10 +723,10 @@ Partial Public Class frmMain
                     ' Dept\yyyy\MMM\dd. MMM is the current culture's abbreviated month name, so
                     ' folder names depend on the machine's culture.
                     relDir = Dept & "\" & Format(createdDate, "yyyy\\MMM\\dd")
-                    srcDir = imgStorePath & relDir
+                    destDir = imgStorePath & relDir
 
-                    If Not Directory.Exists(srcDir) Then
-                        Directory.CreateDirectory(srcDir)
+                    If Not Directory.Exists(destDir) Then
+                        Directory.CreateDirectory(destDir)
                     End If
 
                     Dim fl() As System.IO.FileInfo
@@ -746,7 +744,7 @@ Partial Public Class frmMain
                                 ' File.Move throws if the target name already exists in the dated
                                 ' folder. The exception is logged, and no image row is stored for
                                 ' that page.
-                                File.Move(fl2.FullName, srcDir & "\" & newName)
+                                File.Move(fl2.FullName, destDir & "\" & newName)
 
                                 img = New ConversionStorage.Domain.Image
 

@@ -330,7 +330,7 @@ Partial Public Class frmMain
             ' The grantor is stored on its own right away with SortOrder 1. The grantees are
             ' collected in parties and stored together after both are built.
             If Not String.IsNullOrEmpty(strFullName) Then
-                Dim pty1 As New Party With {
+                Dim grantor As New Party With {
                     .DocumentID = intDocID,
                     .PartyName = strFullName,
                     .PartyType = PartyType.Grantor,
@@ -338,7 +338,7 @@ Partial Public Class frmMain
                 }
 
                 ' Store the grantor.
-                DataController.Parties.StoreParty(pty1)
+                DataController.Parties.StoreParty(grantor)
             End If
 
             Dim parties As New List(Of Party)
@@ -374,7 +374,7 @@ Partial Public Class frmMain
             End If
 
             If Not String.IsNullOrEmpty(strFatherFullName) Then
-                Dim pty2 As New Party With {
+                Dim father As New Party With {
                     .DocumentID = intDocID,
                     .PartyName = strFatherFullName,
                     .PartyType = PartyType.Grantee,
@@ -382,7 +382,7 @@ Partial Public Class frmMain
                 }
                 ' Add the grantee to the list.
 
-                parties.Add(pty2)
+                parties.Add(father)
                 i += 1
             End If
 
@@ -409,7 +409,7 @@ Partial Public Class frmMain
             End If
 
             If Not String.IsNullOrEmpty(strMotherFullName) Then
-                Dim pty3 As New Party With {
+                Dim mother As New Party With {
                     .DocumentID = intDocID,
                     .PartyName = strMotherFullName,
                     .PartyType = PartyType.Grantee,
@@ -417,7 +417,7 @@ Partial Public Class frmMain
                 }
 
                 ' Add the grantee to the list.
-                parties.Add(pty3)
+                parties.Add(mother)
             End If
 
             ' Store the grantees.
@@ -649,14 +649,14 @@ Partial Public Class frmMain
                 strPartyName = strPartyName.Substring(0, 70)
             End If
             If Not String.IsNullOrEmpty(strPartyName) Then
-                Dim pty2 As New Party With {
+                Dim grantor As New Party With {
                     .DocumentID = intDocID,
                     .PartyName = strPartyName,
                     .PartyType = PartyType.Grantor,
                     .SortOrder = 1
                 }
                 ' Store the grantor.
-                DataController.Parties.StoreParty(pty2)
+                DataController.Parties.StoreParty(grantor)
             End If
 
         End While

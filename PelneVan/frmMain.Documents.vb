@@ -83,7 +83,7 @@ Partial Public Class frmMain
         Dim returnCity As String
         Dim returnState As String
         Dim returnZip As String
-        Dim rm As String
+        Dim instrumentName As String
         Dim docPage As String
         Dim fee1 As Decimal
         Dim fee2 As Decimal
@@ -100,15 +100,15 @@ Partial Public Class frmMain
         Dim [property] As String
         Dim tableFieldName As String
         Dim pageCount As Integer
-        Dim recDate As String
-        Dim recTime As String
+        Dim recDateField As String
+        Dim recTimeField As String
         Dim recDateStr As String = "1/1/1900"
         Dim recTimeStr As String = "12:00:00 AM"
-        Dim datePost As String
+        Dim datePostField As String
         Dim returnDateStr As String
         Dim EL1 As Domain.EventLog
         Dim EL2 As Domain.EventLog
-        Dim exNum As Decimal
+        Dim consideration As Decimal
         Dim receiptItemID As Integer
         Dim modifiedCount As Integer
         Dim dirtyData As DirtyFieldData
@@ -164,22 +164,22 @@ Partial Public Class frmMain
             dirtyList.Add(dirtyData)
 
             'Record Date and Time
-            recDate = "rec_date"
-            recTime = "rec_time"
+            recDateField = "rec_date"
+            recTimeField = "rec_time"
             Dim recordDateTime As String
             Dim recDateTemp = String.Empty
 
             ' A null rec_date falls back to recDateStr (1/1/1900). This means every document gets
             ' a record date even when the source has none.
-            If Not IsDBNull(dr(recDate)) Then
-                recDateTemp = DateValue(CType(Trim(CType(dr(recDate), String)), String))
+            If Not IsDBNull(dr(recDateField)) Then
+                recDateTemp = DateValue(CType(Trim(CType(dr(recDateField), String)), String))
             Else
                 recDateTemp = DateValue(recDateStr)
             End If
 
             Dim recTimeTemp As String = String.Empty
-            If Not IsDBNull(dr(recTime)) Then
-                recTimeTemp = CType(Trim(CType(dr(recTime), String)).ToString, String)
+            If Not IsDBNull(dr(recTimeField)) Then
+                recTimeTemp = CType(Trim(CType(dr(recTimeField), String)).ToString, String)
             End If
 
             ' rec_time is stored as bare digits. Three digits become H:MM:00, for example "930"
@@ -362,33 +362,33 @@ Partial Public Class frmMain
 
             'InstrumentName
             tableFieldName = ""
-            rm = String.Empty
+            instrumentName = String.Empty
             If Not String.IsNullOrEmpty(tableFieldName) Then
                 If Not IsDBNull(dr(tableFieldName)) Then
-                    rm = Trim(CType(dr(tableFieldName), String))
+                    instrumentName = Trim(CType(dr(tableFieldName), String))
                 End If
 
                 dirtyData = New DirtyFieldData
                 dirtyData.DataType = ConvertedDataType.String
                 dirtyData.FieldName = "InstrumentName"
-                dirtyData.SingleValue = rm
+                dirtyData.SingleValue = instrumentName
                 dirtyList.Add(dirtyData)
             End If
 
             'Consideration
             tableFieldName = ""
-            exNum = 0
-            Dim doc_exNum = String.Empty
+            consideration = 0
+            Dim considerationText = String.Empty
             If Not String.IsNullOrEmpty(tableFieldName) Then
                 If Not IsDBNull(dr(tableFieldName)) Then
-                    doc_exNum = Trim(CType(dr(tableFieldName), String))
-                    exNum = CType(Val(doc_exNum & String.Empty), Decimal)
+                    considerationText = Trim(CType(dr(tableFieldName), String))
+                    consideration = CType(Val(considerationText & String.Empty), Decimal)
                 End If
 
                 dirtyData = New DirtyFieldData
                 dirtyData.DataType = ConvertedDataType.Numeric
                 dirtyData.FieldName = "Consideration"
-                dirtyData.SingleValue = CType(exNum, String)
+                dirtyData.SingleValue = CType(consideration, String)
                 dirtyList.Add(dirtyData)
             End If
 
@@ -460,13 +460,13 @@ Partial Public Class frmMain
             End If
 
             'DateReturned
-            datePost = "date_post"
+            datePostField = "date_post"
             returnDateStr = String.Empty
             Dim returnDateTemp As Date? = Nothing
-            If Not String.IsNullOrEmpty(datePost) Then
-                If Not IsDBNull(dr(datePost)) Then
-                    If IsDate(dr(datePost)) Then
-                        returnDateStr = dr(datePost).ToString()
+            If Not String.IsNullOrEmpty(datePostField) Then
+                If Not IsDBNull(dr(datePostField)) Then
+                    If IsDate(dr(datePostField)) Then
+                        returnDateStr = dr(datePostField).ToString()
                         ' A date_post in December 1899 is treated as no return date and left
                         ' empty. Any value that fails IsDate is also left empty.
                         If Year(DateValue(returnDateStr)) = 1899 AndAlso Month(DateValue(returnDateStr)) = 12 Then

@@ -42,7 +42,7 @@ Partial Public Class frmMain
         Dim strSQL As String, strDest As String
         Dim strDept As String, strCopy As String, strFilePath As String, strSrcFileName As String
         Dim strResourcePath As String, strImageFileName As String
-        Dim strStorageRevLocationSubID As String, strExt03 As String, strStorageRev As String, strRecordDate As Date
+        Dim strStorageRevLocationSubID As String, strDocFolder As String, strStorageRev As String, dtmRecordDate As Date
         Dim strSourceFileName As String, strPageNo As String
         Dim intPageNo As Integer
 
@@ -93,7 +93,7 @@ Partial Public Class frmMain
 
                 '   Initialize variables
                 strStorageRevLocationSubID = String.Empty
-                strExt03 = String.Empty
+                strDocFolder = String.Empty
                 strStorageRev = String.Empty
                 strSourceFileName = String.Empty
                 strPageNo = String.Empty
@@ -120,7 +120,7 @@ Partial Public Class frmMain
                 ' pads to "00000000".
                 strStorageRevLocationSubID = strStorageRevLocationSubID.PadLeft(8, "0"c)
 
-                strExt03 = Trim(.Item("DocGUID")) & ".FDD"
+                strDocFolder = Trim(.Item("DocGUID")) & ".FDD"
 
                 strStorageRev = .Item("StorageRev").ToString
                 ' For example, a StorageRev of 7 becomes "00000007.REV".
@@ -141,17 +141,17 @@ Partial Public Class frmMain
 
                 ' This gives the source folder as root\<8-digit SubID>\<DocGUID>.FDD\<8-digit
                 ' rev>.REV\Files\, for example root\00000042\<guid>.FDD\00000007.REV\Files\.
-                strImageDestination = strImageDestination & strStorageRevLocationSubID & "\" & strExt03 & "\" & strStorageRev & "\Files\"
+                strImageDestination = strImageDestination & strStorageRevLocationSubID & "\" & strDocFolder & "\" & strStorageRev & "\Files\"
 
                 '   If the document has already been converted (doc ID > 0)...
                 If intDocID > 0 Then
 
                     '   Get the document's record date
-                    strRecordDate = GetRecordDate(conDest, intDocID)
+                    dtmRecordDate = GetRecordDate(conDest, intDocID)
                     ' In a .NET format string, "\\" gives a literal backslash, so this yields
                     ' Dept\year\abbreviated month\two-digit day. The month name follows the
                     ' current culture.
-                    strDest = strDept & "\" & Format(strRecordDate, "yyyy\\MMM\\dd")
+                    strDest = strDept & "\" & Format(dtmRecordDate, "yyyy\\MMM\\dd")
                     strFilePath = strResourcePath & strDest
 
                     '   Initialize a DirectoryInfo object to represent the active directory
@@ -419,7 +419,7 @@ Partial Public Class frmMain
 
         '   Declare variables
         Dim intDeptID As Integer, intDocID As Integer, intPageNo As Integer
-        Dim strDept As String, strImageDestination As String, strFilePath As String, strFolder As String, strSrcFileName As String, strImageFileName As String, strSQL As String, strResult As String, strDocNum As String, strExt03 As String, strCopy As String, strDest As String
+        Dim strDept As String, strImageDestination As String, strFilePath As String, strFolder As String, strSrcFileName As String, strImageFileName As String, strSQL As String, strResult As String, strDocNum As String, strSearchOption As String, strCopy As String, strDest As String
 
         strImageDestination = txtSrcImages.Text
         If Not strImageDestination.EndsWith("\") Then strImageDestination = strImageDestination & "\"
@@ -447,13 +447,13 @@ Partial Public Class frmMain
 
         '   Get a list of all images in the current directory
         If chkSearch.Checked Then
-            strExt03 = 1
+            strSearchOption = 1
         Else
-            strExt03 = 0
+            strSearchOption = 0
         End If
         ' The string "0" or "1" converts to SearchOption: 0 is TopDirectoryOnly and 1 is
         ' AllDirectories.
-        Dim afiImages As FileInfo() = diImages.GetFiles("*.*", strExt03)
+        Dim afiImages As FileInfo() = diImages.GetFiles("*.*", strSearchOption)
         Dim afiImage As FileInfo
         For Each afiImage In afiImages
             ' A file named <doc number>_<page>, such as 123_002.tif, is page 2 of that document in

@@ -456,32 +456,32 @@ Partial Public Class frmMain
 
             'PREVIOUS NAMES
 
-            Dim sPrevFMame = String.Empty
+            Dim sPrevFName = String.Empty
             If Not String.IsNullOrEmpty("Bride: Previous First Name") Then
                 If Not IsDBNull(rdrSrc("Bride: Previous First Name")) Then
-                    sPrevFMame = Trim(rdrSrc("Bride: Previous First Name"))
+                    sPrevFName = Trim(rdrSrc("Bride: Previous First Name"))
                 End If
             End If
 
             dfdTemp = New DirtyFieldData
             dfdTemp.DataType = ConvertedDataType.String
             dfdTemp.FieldName = "PreviousFirstName"
-            dfdTemp.SingleValue = sPrevFMame
+            dfdTemp.SingleValue = sPrevFName
             lstPartyDirtyData.Add(dfdTemp)
 
             'PREVIOUS NAMES
 
-            Dim sPrevMMame = String.Empty
+            Dim sPrevMName = String.Empty
             If Not String.IsNullOrEmpty("Bride: Previous Middle Name") Then
                 If Not IsDBNull(rdrSrc("Bride: Previous Middle Name")) Then
-                    sPrevMMame = Trim(rdrSrc("Bride: Previous Middle Name"))
+                    sPrevMName = Trim(rdrSrc("Bride: Previous Middle Name"))
                 End If
             End If
 
             dfdTemp = New DirtyFieldData
             dfdTemp.DataType = ConvertedDataType.String
             dfdTemp.FieldName = "PreviousMiddleName"
-            dfdTemp.SingleValue = sPrevMMame
+            dfdTemp.SingleValue = sPrevMName
             lstPartyDirtyData.Add(dfdTemp)
 
             'POST-MARRIAgE
@@ -638,7 +638,7 @@ Partial Public Class frmMain
             FemaleParty.AltFirstName = drCleanedUpFemale.AltFirstName
             FemaleParty.AltMiddleName = drCleanedUpFemale.AltMiddleName
             FemaleParty.AltLastName = drCleanedUpFemale.AltLastName
-            FemaleParty.FelonyLocation = drCleanedUpFemale.FelonlyLocation
+            FemaleParty.FelonyLocation = drCleanedUpFemale.FelonyLocation
             FemaleParty.HasFelonyConviction = drCleanedUpFemale.HasFelonyConviction
 
             lParties.Add(FemaleParty)
@@ -853,32 +853,32 @@ Partial Public Class frmMain
 
             'PREVIOUS NAMES
 
-            sPrevFMame = String.Empty
+            sPrevFName = String.Empty
             If Not String.IsNullOrEmpty("Groom: Previous First Name") Then
                 If Not IsDBNull(rdrSrc("Groom: Previous First Name")) Then
-                    sPrevFMame = Trim(rdrSrc("Groom: Previous First Name"))
+                    sPrevFName = Trim(rdrSrc("Groom: Previous First Name"))
                 End If
             End If
 
             dfdTemp = New DirtyFieldData
             dfdTemp.DataType = ConvertedDataType.String
             dfdTemp.FieldName = "PreviousFirstName"
-            dfdTemp.SingleValue = sPrevFMame
+            dfdTemp.SingleValue = sPrevFName
             lstPartyDirtyDataMale.Add(dfdTemp)
 
             'PREVIOUS NAMES
 
-            sPrevMMame = String.Empty
+            sPrevMName = String.Empty
             If Not String.IsNullOrEmpty("Groom: Previous Middle Name") Then
                 If Not IsDBNull(rdrSrc("Groom: Previous Middle Name")) Then
-                    sPrevMMame = Trim(rdrSrc("Groom: Previous Middle Name"))
+                    sPrevMName = Trim(rdrSrc("Groom: Previous Middle Name"))
                 End If
             End If
 
             dfdTemp = New DirtyFieldData
             dfdTemp.DataType = ConvertedDataType.String
             dfdTemp.FieldName = "PreviousMiddleName"
-            dfdTemp.SingleValue = sPrevMMame
+            dfdTemp.SingleValue = sPrevMName
             lstPartyDirtyDataMale.Add(dfdTemp)
 
             'POST-MARRIAgE
@@ -1024,7 +1024,7 @@ Partial Public Class frmMain
             MaleParty.AltFirstName = drCleanedUpMaleParty.AltFirstName
             MaleParty.AltMiddleName = drCleanedUpMaleParty.AltMiddleName
             MaleParty.AltLastName = drCleanedUpMaleParty.AltLastName
-            MaleParty.FelonyLocation = drCleanedUpMaleParty.FelonlyLocation
+            MaleParty.FelonyLocation = drCleanedUpMaleParty.FelonyLocation
             MaleParty.HasFelonyConviction = drCleanedUpMaleParty.HasFelonyConviction
 
             lMaleParty.Add(MaleParty)

@@ -89,7 +89,7 @@ Public Class CleanerTests
         Assert.Equal("Divorce", party.PreviousEndReason)
         Assert.Equal("Lee", party.PrevLastName)
         Assert.True(party.HasFelonyConviction)
-        Assert.Equal("Idaho", party.FelonlyLocation)
+        Assert.Equal("Idaho", party.FelonyLocation)
         Assert.Equal(3, party.MarriageCount)
         Assert.Equal(#5/6/2001#, party.DateEnded.Value)
         Assert.Equal(2, party.PartyType)

@@ -15,14 +15,14 @@ Namespace CommonUtil
         Public Property AltFirstName As String
         Public Property AltMiddleName As String
         Public Property HasFelonyConviction As Boolean
-        Public Property FelonlyLocation As String
+        Public Property FelonyLocation As String
         Public Property PartyType As Integer
     End Class
 
     ''' <summary>
     ''' Cleans one bride or groom: ResidenceCounty becomes County, EndReason PreviousEndReason,
-    ''' the Previous names Prev names, FelonyLocation FelonlyLocation and Type PartyType. A felon
-    ''' indicator of "Y" means a felony conviction.
+    ''' the Previous names Prev names and Type PartyType. A felon indicator of "Y" means a felony
+    ''' conviction.
     ''' </summary>
     Public Class MarriagePartyTextCleaner
         Public Shared Function Clean(ByVal fields As List(Of DirtyFieldData)) As CleanedUpMarriageParty
@@ -42,7 +42,7 @@ Namespace CommonUtil
             party.AltFirstName = f.Text("AltFirstName")
             party.AltMiddleName = f.Text("AltMiddleName")
             party.HasFelonyConviction = UCase(f.Text("HasFelonyConviction")) = "Y"
-            party.FelonlyLocation = f.Text("FelonyLocation")
+            party.FelonyLocation = f.Text("FelonyLocation")
             party.PartyType = CInt(f.Number("Type"))
             Return party
         End Function
