@@ -202,7 +202,7 @@ Partial Public Class frmMain
             convertedEvent = New EventLog()
             convertedEvent.Title = "Converted"
             convertedEvent.Details = "Document " + strDocNum + " was converted into Document Pro."
-            convertedEvent.ItemType = 2
+            convertedEvent.ItemType = ItemType.Document
             convertedEvent.EventDateTime = Now.ToLongTimeString + " " + Now.ToShortDateString
             convertedEvent.UserID = 1
             convertedEvent.ItemID = nDocID
@@ -212,7 +212,7 @@ Partial Public Class frmMain
             createEvent = New EventLog()
             createEvent.Title = "Created"
             createEvent.Details = "Document " + strDocNum + " created."
-            createEvent.ItemType = 2
+            createEvent.ItemType = ItemType.Document
             ' The Created event uses the same timestamp as the document's DateCreated. The
             ' Converted event uses the time it is written.
             createEvent.EventDateTime = dtmCreated
@@ -280,7 +280,7 @@ Partial Public Class frmMain
                 party = New Party()
                 party.DocumentID = nDocID
                 party.PartyName = strGrantor
-                party.PartyType = 1
+                party.PartyType = PartyType.Grantor
                 party.SortOrder = 1
                 ConversionStorage.DataController.Parties.StoreParty(party)
             End If
@@ -317,7 +317,7 @@ Partial Public Class frmMain
                 partyGrantee = New Party()
                 partyGrantee.DocumentID = nDocID
                 partyGrantee.PartyName = strGrantee
-                partyGrantee.PartyType = 2
+                partyGrantee.PartyType = PartyType.Grantee
                 partyGrantee.SortOrder = nOrderID
                 parties.Add(partyGrantee)
 
@@ -351,7 +351,7 @@ Partial Public Class frmMain
                 partyGrantee = New Party()
                 partyGrantee.DocumentID = nDocID
                 partyGrantee.PartyName = strGrantee
-                partyGrantee.PartyType = 2
+                partyGrantee.PartyType = PartyType.Grantee
                 partyGrantee.SortOrder = nOrderID
                 parties.Add(partyGrantee)
             End If

@@ -601,7 +601,7 @@ Partial Public Class frmMain
             Dim EL = New Domain.EventLog()
             EL.Title = "Converted"
             EL.Details = "Document " & docNum & " was converted into Document Pro."
-            EL.ItemType = 2
+            EL.ItemType = Domain.ItemType.Document
             ' This event time is built as long time followed by short date, while the Created
             ' entry uses dateCreated directly.
             EL.EventDateTime = Now.ToLongTimeString & " " & Now.ToShortDateString
@@ -614,7 +614,7 @@ Partial Public Class frmMain
             EL = New Domain.EventLog()
             EL.Title = "Created"
             EL.Details = "Document " & docNum & " created."
-            EL.ItemType = 2
+            EL.ItemType = Domain.ItemType.Document
             EL.EventDateTime = dateCreated
             EL.ItemID = docID
             EL.UserID = 1
@@ -626,7 +626,7 @@ Partial Public Class frmMain
                 EL = New Domain.EventLog()
                 EL.Title = "Modified"
                 EL.Details = "Document " & docNum & " was modified."
-                EL.ItemType = 2
+                EL.ItemType = Domain.ItemType.Document
                 EL.EventDateTime = dateCreated
                 EL.ItemID = docID
                 EL.UserID = 1

@@ -89,7 +89,7 @@ Partial Public Class frmMain
                 cmdDest.Parameters.Clear()
                 cmdDest.Parameters.AddWithValue("@DocID", iDocID)
                 cmdDest.Parameters.AddWithValue("@PartyName", sGrantor)
-                cmdDest.Parameters.AddWithValue("@PartyType", 1)
+                cmdDest.Parameters.AddWithValue("@PartyType", CInt(PartyType.Grantor))
                 cmdDest.Parameters.AddWithValue("@SortOrder", iSeq)
                 cmdDest.ExecuteNonQuery()
             End If
@@ -176,7 +176,7 @@ Partial Public Class frmMain
                 cmdDest.Parameters.Clear()
                 cmdDest.Parameters.AddWithValue("@DocID", iDocID)
                 cmdDest.Parameters.AddWithValue("@PartyName", sGrantee)
-                cmdDest.Parameters.AddWithValue("@PartyType", 2)
+                cmdDest.Parameters.AddWithValue("@PartyType", CInt(PartyType.Grantee))
                 cmdDest.Parameters.AddWithValue("@SortOrder", iSeq)
                 cmdDest.ExecuteNonQuery()
             End If

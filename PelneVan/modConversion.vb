@@ -102,10 +102,10 @@ Public Module modConversion
     End Function
 
     ''' <summary>
-    ''' The grantee (PartyType 2) with that sort order on the document.
+    ''' The grantee with that sort order on the document.
     ''' </summary>
     Public Function GetPartyID(ByVal con As SqlConnection, ByVal docID As Integer, ByVal granteeNumber As Integer) As Integer
-        Return LookupID(con, "SELECT PartyID FROM Parties WHERE DocID = @p0 AND PartyType = @p1 AND SortOrder = @p2", docID, 2, granteeNumber)
+        Return LookupID(con, "SELECT PartyID FROM Parties WHERE DocID = @p0 AND PartyType = @p1 AND SortOrder = @p2", docID, CInt(ConversionStorage.Domain.PartyType.Grantee), granteeNumber)
     End Function
 
     ''' <summary>
