@@ -34,7 +34,6 @@ Partial Public Class frmMain
 
         Dim nTableRecCount As Integer
         Dim strSQL As String
-        Dim strMsg As String
 
         ' rows in table 
         strSQL = "SELECT * FROM Birth1"
@@ -51,7 +50,6 @@ Partial Public Class frmMain
         Dim strDocumentNumber As String
         Dim strGrantor As String
         Dim strDate As String
-        Dim dRecDate As Date
         Dim dtmCreated As DateTime
         Dim dtmModified As DateTime
         Dim strNotes As String
@@ -67,7 +65,6 @@ Partial Public Class frmMain
         Dim party As Party
         Dim parties As List(Of Party)
         Dim partyGrantee As Party
-        Dim partySeller As Party
 
         Do While lDataRecords.Read()
 

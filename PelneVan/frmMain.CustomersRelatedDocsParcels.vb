@@ -9,8 +9,6 @@ Imports ConversionStorage.Domain
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-    Private mLastDate As Date
-
     ''' <summary>
     ''' Each row of cust.dbf becomes one Customers row and one PartyLookup row. Empty fields become
     ''' empty strings through the &amp; "" appends.
@@ -19,7 +17,6 @@ Partial Public Class frmMain
         Dim cmdSrc As New System.Data.Odbc.OdbcCommand
         Dim cmdDest As New System.Data.OleDb.OleDbCommand
         Dim rdr As System.Data.Odbc.OdbcDataReader
-        Dim cnt As Integer
         Dim culAddr1 As String
         Dim culAddr2 As String
         Dim culCity As String
@@ -151,7 +148,6 @@ Partial Public Class frmMain
         Dim rdr As System.Data.Odbc.OdbcDataReader
         Dim tblHeaders As New System.Data.DataTable
         Dim sSQL As String
-        Dim cnt As Integer
         Dim docID As Integer
         Dim paID As Integer
         Dim granteeNumber As Integer
@@ -287,8 +283,6 @@ Partial Public Class frmMain
         Dim docID2 As Integer
         Dim relDoc As String
         Dim relDocNumber As String
-        Dim bookType As String
-        Dim bookVal As String
         Dim book As String
         Dim page As String
         Dim newWhere As String
@@ -406,14 +400,11 @@ Partial Public Class frmMain
         Dim adp As New System.Data.Odbc.OdbcDataAdapter()
         Dim rdr As System.Data.Odbc.OdbcDataReader
         Dim tblHeaders As New System.Data.DataTable
-        Dim cnt As Integer
-        Dim cnt2 As Integer
         Dim docNumber As String
         Dim relDocNumber As String
         Dim sSQL As String
         Dim docID As Integer
         Dim docID2 As Integer
-        Dim sortOrder As Integer
 
         cmdSrc.Connection = conSrc
         cmdSrc2.Connection = conSrc
@@ -443,8 +434,8 @@ Partial Public Class frmMain
                 relDocNumber = ""
             End If
 
-            docID = CInt(GetDocID(conDest, docNumber) & "")
-            docID2 = CInt(GetDocID(conDest, relDocNumber) & "")
+            docID = GetDocID(conDest, docNumber)
+            docID2 = GetDocID(conDest, relDocNumber)
 
             If docID2 > 0 Then
                 relDocNumber = String.Empty
@@ -523,7 +514,7 @@ Partial Public Class frmMain
                 propstr = propstr.Substring(1, propstr.Length - 1)
             End If
 
-            parcels = propstr.Split(CChar(":"))
+            parcels = propstr.Split(":"c)
 
             UpdateStatus("Converting parcel numbers for doc " & docNumber, False)
 
@@ -567,30 +558,21 @@ Partial Public Class frmMain
         Dim adp As New System.Data.Odbc.OdbcDataAdapter
         Dim tblHeaders As New System.Data.DataTable
         Dim sSQL As String
-        Dim cnt As Integer
         Dim imageCount As Integer
         Dim docNumber As String
         Dim dbDocID As Integer
         Dim lastDocNumber As String
         Dim imageName As String
-        Dim oldName As String
         Dim newName As String
         Dim imgSourcePath As String
-        Dim imgDestPath As String
-        Dim dataFilePath As String
         Dim textFilePath As String
         Dim schemaIni As String
         Dim fileCreated As String
         Dim createdDate As Date
-        Dim headerFQN As String
         Dim textFileName As String
-        Dim textFileFQN As String
         Dim Dept As String
         Dim DeptID As Integer
-        Dim i As Integer
         Dim imgStorePath As String
-        Dim fSource As FileInfo
-        Dim fNewName As FileInfo
         Dim img As ConversionStorage.Domain.Image
         Dim relDir As String
         Dim destDir As String

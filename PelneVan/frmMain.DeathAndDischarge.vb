@@ -5,8 +5,6 @@ Imports ConversionStorage.Domain
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-    Private mDateValue As Date
-
     ''' <summary>
     ''' Converts every row of the source Death table into one Document, with the DEATH instrument,
     ''' one grantor built from the deceased's name, and up to two grantees built from the father's

@@ -10,8 +10,6 @@ Partial Public Class frmMain
 
 #Region "Class Level Variables"
 
-    Private mSavedDate As Date
-
 #End Region
 
 #Region "Conversion Procedures"
@@ -106,8 +104,6 @@ Partial Public Class frmMain
         Dim recTimeStr As String = "12:00:00 AM"
         Dim datePostField As String
         Dim returnDateStr As String
-        Dim EL1 As Domain.EventLog
-        Dim EL2 As Domain.EventLog
         Dim consideration As Decimal
         Dim receiptItemID As Integer
         Dim modifiedCount As Integer
@@ -129,7 +125,6 @@ Partial Public Class frmMain
         Dim docBook As String
         Dim docID As Integer
 
-        Dim documentList As List(Of Domain.Document)
 
         ' Each row builds a fresh dirty list, so no field value carries over from the previous
         ' document.
@@ -139,9 +134,6 @@ Partial Public Class frmMain
             'DocNumber
             tableFieldName = "doc_numb"
             docNum = String.Empty
-            If Not IsDBNull(dr(tableFieldName)) Then
-                docNum = Trim(CType(dr(tableFieldName), String))
-            End If
             If Not IsDBNull(dr(tableFieldName)) Then
                 docNum = Trim(CType(dr(tableFieldName), String))
             End If
@@ -172,14 +164,14 @@ Partial Public Class frmMain
             ' A null rec_date falls back to recDateStr (1/1/1900). This means every document gets
             ' a record date even when the source has none.
             If Not IsDBNull(dr(recDateField)) Then
-                recDateTemp = DateValue(CType(Trim(CType(dr(recDateField), String)), String))
+                recDateTemp = DateValue(Trim(CType(dr(recDateField), String)))
             Else
                 recDateTemp = DateValue(recDateStr)
             End If
 
             Dim recTimeTemp As String = String.Empty
             If Not IsDBNull(dr(recTimeField)) Then
-                recTimeTemp = CType(Trim(CType(dr(recTimeField), String)).ToString, String)
+                recTimeTemp = Trim(CType(dr(recTimeField), String))
             End If
 
             ' rec_time is stored as bare digits. Three digits become H:MM:00, for example "930"
@@ -187,9 +179,9 @@ Partial Public Class frmMain
             ' "14:15:00". Any other length falls back to midnight.
             If Not String.IsNullOrEmpty(recTimeTemp) Then
                 If recTimeTemp.Length = 3 Then
-                    recTimeTemp = CType(Microsoft.VisualBasic.Left(recTimeTemp, 1) & ":" & Microsoft.VisualBasic.Right(recTimeTemp, 2) & ":00", String)
+                    recTimeTemp = Microsoft.VisualBasic.Left(recTimeTemp, 1) & ":" & Microsoft.VisualBasic.Right(recTimeTemp, 2) & ":00"
                 ElseIf recTimeTemp.Length = 4 Then
-                    recTimeTemp = CType(Microsoft.VisualBasic.Left(recTimeTemp, 2) & ":" & Microsoft.VisualBasic.Right(recTimeTemp, 2) & ":00", String)
+                    recTimeTemp = Microsoft.VisualBasic.Left(recTimeTemp, 2) & ":" & Microsoft.VisualBasic.Right(recTimeTemp, 2) & ":00"
                 Else
                     recTimeTemp = recTimeStr
                 End If
@@ -261,14 +253,12 @@ Partial Public Class frmMain
             End If
 
             'ReturnAdd2
-            Dim tempNullString = String.Empty
             tableFieldName = "address2"
             returnAdd2 = String.Empty
             If Not String.IsNullOrEmpty(tableFieldName) Then
                 If Not IsDBNull(dr(tableFieldName)) Then
                     returnAdd2 = Trim(dr(tableFieldName))
                 End If
-                returnAdd2 = returnAdd2 & tempNullString
 
                 dirtyData = New DirtyFieldData
                 dirtyData.DataType = ConvertedDataType.String
@@ -555,7 +545,6 @@ Partial Public Class frmMain
             modifiedCount = 0
 
             'Insert converted document into Documents table and obtain the new docID
-            documentList = New List(Of Domain.Document)
 
             doc = New Domain.Document()
             doc.DocNum = cleanDoc.DocNumber
@@ -586,7 +575,6 @@ Partial Public Class frmMain
             doc.TitleNumber = String.Empty
             doc.ReleasedBy = String.Empty
             doc.ReceiptID = receiptID
-            documentList.Add(doc)
 
             ' The document must be stored before GetDocID, because the event logs, book and page,
             ' receipt item and transactions all need its database ID.
@@ -608,8 +596,7 @@ Partial Public Class frmMain
             EL.UserID = 1
             EL.ItemID = docID
             EL.WorkStation = GetMachineName()
-            EL1 = EL
-            eventLog.Add(EL1)
+            eventLog.Add(EL)
 
             EL = New Domain.EventLog()
             EL.Title = "Created"
@@ -619,8 +606,7 @@ Partial Public Class frmMain
             EL.ItemID = docID
             EL.UserID = 1
             EL.WorkStation = GetMachineName()
-            EL2 = EL
-            eventLog.Add(EL2)
+            eventLog.Add(EL)
 
             If modifiedCount > 0 Then
                 EL = New Domain.EventLog()

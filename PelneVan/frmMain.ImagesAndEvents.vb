@@ -57,7 +57,7 @@ Partial Public Class frmMain
         strDept = cboDepartments.Text & ""
 
         '   If the user doesn't select a department, throw a warning
-        If String.IsNullOrEmpty((strDept)) Then
+        If String.IsNullOrEmpty(strDept) Then
             MessageBox.Show("Please select a department from the list.")
             mWarning = True
             Exit Sub
@@ -419,7 +419,7 @@ Partial Public Class frmMain
 
         '   Declare variables
         Dim intDeptID As Integer, intDocID As Integer, intPageNo As Integer
-        Dim strDept As String, strImageDestination As String, strFilePath As String, strFolder As String, strSrcFileName As String, strImageFileName As String, strSQL As String, strResult As String, strDocNum As String, strSearchOption As String, strCopy As String, strDest As String
+        Dim strDept As String, strImageDestination As String, strFilePath As String, strSrcFileName As String, strImageFileName As String, strSQL As String, strDocNum As String, strSearchOption As String, strDest As String
 
         strImageDestination = txtSrcImages.Text
         If Not strImageDestination.EndsWith("\") Then strImageDestination = strImageDestination & "\"

@@ -2,7 +2,6 @@ Imports System.Data.OleDb
 Imports System.Data.SqlClient
 Imports ConversionStorage.DataController
 Imports ConversionStorage.Domain
-Imports PelneVan.PartyNameCleaner
 
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
@@ -27,15 +26,11 @@ Partial Public Class frmMain
         Dim dtPar As New DataTable
         Dim iDocNumSrc As Integer
         Dim iNewLicenseID As Integer
-        Dim iNewPrimaryPartyID As Integer
-        Dim iNewSecondaryPartyID As Integer
         Dim iPreviousMaritalStatusID As Integer
         Dim iCurrentMaritalStatusID As Integer
         Dim iRaceID As Integer
         Dim iPreviousMarriageCount As Integer = 0
         Dim drTemp As DataRow
-        Dim bFemaleMarriedIsDirect As Boolean
-        Dim bMaleMarriedIsDirect As Boolean
 
         cmdSrc.Connection = conSrc
         cmdSrcPar.Connection = conSrc
@@ -62,9 +57,7 @@ Partial Public Class frmMain
             'reset all the fields
             Dim iFemalePartyID As Integer
             Dim FemaleParty As ConversionStorage.Domain.MarriageParty
-            Dim lFemaleParties As List(Of ConversionStorage.Domain.MarriageParty)
             Dim drCleanedUpFemale As CleanedUpMarriageParty
-            Dim drCleanedUpMale As CleanedUpMarriageParty
             Dim drCleanedUpData As CleanedUpMarriageLicense
             ' This list is declared with New, so each record starts with an empty list. A Dim
             ' without an initializer inside a VB loop is not reset and keeps its value from the
@@ -328,9 +321,6 @@ Partial Public Class frmMain
             sPrevFirstName = String.Empty
             sPrevMiddleName = String.Empty
 
-            Dim sFirstName As String
-            Dim sMiddleName As String
-            Dim sLastName As String
             Dim sRace As String
             Dim iMarriageCount As Integer
 
@@ -736,7 +726,6 @@ Partial Public Class frmMain
             ' reset before it is read.
             Dim lstPartyDirtyDataMale As New List(Of DirtyFieldData)
             Dim MaleParty As ConversionStorage.Domain.MarriageParty
-            Dim lMaleParties As List(Of ConversionStorage.Domain.MarriageParty)
             Dim iMaleRaceID As Integer
             Dim iMalePartyID As Integer
             Dim iMalePreviousMaritalStatusID As Integer

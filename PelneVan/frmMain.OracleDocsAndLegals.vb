@@ -2,13 +2,10 @@ Imports System.Data.SqlClient
 Imports System.Data.Common
 Imports ConversionStorage.DataController
 Imports ConversionStorage.Domain
-Imports DocuPro.LegalUtil.DocLegalNormalization
 Imports System.Math
 
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
-
-    Private a As Date
 
     '**************************************************************************************************************************************
     '************************************** CONVERTING DOCUMENTS FROM ORACLE CONVERSION **************************************************************
@@ -26,26 +23,10 @@ Partial Public Class frmMain
         Dim createdBy As String
         Dim createdByID As Integer
         Dim strFieldList As String = String.Empty
-        Dim dType As String
-        Dim sComboBox As String
-        Dim strNotes As String
-        Dim nLineCount As Integer
-        Dim strToday As String
-        Dim strTemp As String
-        Dim nLength As Integer     'tempural length variable
-        Dim strText As String
-        Dim strDescript As String
         Dim strPagesOrderBy As String = String.Empty
         Dim strResourcePath As String = String.Empty
         Dim strDocID As String
-        Dim strDocTitle As String
-        Dim oPassedFilePath As String
-        Dim OriginalDocID As String
-        Dim strFileName As String
         Dim strFullResourcePath As String = String.Empty
-        Dim strImagesTable As String
-        Dim strCode, strDocTempCode As String
-        Dim strDocData As Byte()
         Dim paralegal As String = String.Empty
         Dim legalAsst As String = String.Empty
         Dim secretary As String = String.Empty
@@ -55,7 +36,6 @@ Partial Public Class frmMain
         Dim strFormat As String = String.Empty
         Dim strMimeTypeID As String = String.Empty
         Dim strRoleNote As String = String.Empty
-        Dim nDocRoleID As Integer
 
         Dim strSQL As String
         Dim strLastCompletedDocID As String = String.Empty
@@ -171,7 +151,7 @@ Partial Public Class frmMain
             Exit Sub
         End If
 
-        Dim nSecID, nDocTypeID, nDocCategoryID, nCitizenshipID, nGenderID, nDeptID, nSubtypeID As Integer
+        Dim nDeptID As Integer
         Dim strSQL As String
         Dim strDept As String
         strDept = cboDepartments.Text                   'pick up dept selection

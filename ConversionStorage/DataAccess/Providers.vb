@@ -519,7 +519,7 @@ Namespace DataAccess
             ' A CityID that is missing, zero or negative is stored as NULL, not as the number. For
             ' example, CityID 0 or -1 gives NULL, while CityID 14 gives 14. No zero city can be
             ' written through this method.
-            parms.Add(New Parameter("@CityID", (CType(If(subdiv.CityID Is Nothing OrElse subdiv.CityID.Value <= 0, SqlTypes.SqlInt32.Null, CType(subdiv.CityID.Value, SqlTypes.SqlInt32)), SqlTypes.SqlInt32))))
+            parms.Add(New Parameter("@CityID", If(subdiv.CityID Is Nothing OrElse subdiv.CityID.Value <= 0, SqlTypes.SqlInt32.Null, CType(subdiv.CityID.Value, SqlTypes.SqlInt32))))
             parms.Add(New Parameter("@Description", subdiv.Description))
             parms.Add(New Parameter("@Twp", subdiv.Twp))
             parms.Add(New Parameter("@Rge", subdiv.Rge))
@@ -527,7 +527,7 @@ Namespace DataAccess
             parms.Add(New Parameter("@Condo", subdiv.Condo))
             ' JurisdictionID gets the same treatment as CityID: missing, zero or negative becomes
             ' NULL, and positive values pass through unchanged.
-            parms.Add(New Parameter("@JurisdictionID", (CType(If(subdiv.JurisdictionID Is Nothing OrElse subdiv.JurisdictionID.Value <= 0, SqlTypes.SqlInt32.Null, CType(subdiv.JurisdictionID.Value, SqlTypes.SqlInt32)), SqlTypes.SqlInt32))))
+            parms.Add(New Parameter("@JurisdictionID", If(subdiv.JurisdictionID Is Nothing OrElse subdiv.JurisdictionID.Value <= 0, SqlTypes.SqlInt32.Null, CType(subdiv.JurisdictionID.Value, SqlTypes.SqlInt32))))
 
             Return parms
         End Function
