@@ -167,14 +167,14 @@ Partial Public Class frmMain
         While srcReader.Read()
             Dim strDocNumber As String = String.Empty
             Dim dirtyLegals As New List(Of DirtyFieldData)
-            Dim strT As String = "DOCID"
+            Dim strDocIDField As String = "DOCID"
             Dim strDoc As String = String.Empty
             ' Each source field is read only when its column name is non-empty. Otherwise the
             ' value stays empty. DocNumber, Sort, City, Subdivision and Legal are added to the
             ' list only when their column is named. The other fields are always added, even when
             ' empty.
-            If Not String.IsNullOrEmpty(strT) Then
-                If Not IsDBNull(srcReader.Item(strT)) Then strDoc = Trim(srcReader.Item(strT)) & String.Empty
+            If Not String.IsNullOrEmpty(strDocIDField) Then
+                If Not IsDBNull(srcReader.Item(strDocIDField)) Then strDoc = Trim(srcReader.Item(strDocIDField)) & String.Empty
                 Dim legalData = New DirtyFieldData
                 legalData.DataType = CommonUtil.ConvertedDataType.String
                 legalData.FieldName = "DocNumber"
@@ -187,11 +187,11 @@ Partial Public Class frmMain
 
             '===================================================================================================================================================
             ' LEGAL_ID
-            Dim strV As String = ""
+            Dim strLegalIDField As String = ""
             Dim strLegal_ID As String = String.Empty
-            If Not String.IsNullOrEmpty(strV) Then
-                If Not IsDBNull(srcReader.Item(strV)) Then
-                    strLegal_ID = Trim(srcReader.Item(strV))
+            If Not String.IsNullOrEmpty(strLegalIDField) Then
+                If Not IsDBNull(srcReader.Item(strLegalIDField)) Then
+                    strLegal_ID = Trim(srcReader.Item(strLegalIDField))
                 Else
                     strLegal_ID = String.Empty
                 End If
@@ -203,10 +203,10 @@ Partial Public Class frmMain
                 dirtyLegals.Add(legalData)
 
             End If
-            Dim strU As String = ""
+            Dim strCityField As String = ""
             Dim strCity As String = String.Empty
-            If Not String.IsNullOrEmpty(strU) Then
-                If Not IsDBNull(srcReader.Item(strU)) Then strCity = Trim(srcReader.Item(strU)) 'city code
+            If Not String.IsNullOrEmpty(strCityField) Then
+                If Not IsDBNull(srcReader.Item(strCityField)) Then strCity = Trim(srcReader.Item(strCityField)) 'city code
                 Dim legalData = New DirtyFieldData
                 legalData.DataType = CommonUtil.ConvertedDataType.String
                 legalData.FieldName = "City"
@@ -215,10 +215,10 @@ Partial Public Class frmMain
 
             End If
             ' SUBDIVISION
-            Dim strAdd As String = ""
+            Dim strSubdivisionField As String = ""
             Dim strSubdivision As String = String.Empty
-            If Not String.IsNullOrEmpty(strAdd) Then
-                If Not IsDBNull(srcReader.Item(strAdd)) Then strSubdivision = Trim(srcReader.Item(strAdd))
+            If Not String.IsNullOrEmpty(strSubdivisionField) Then
+                If Not IsDBNull(srcReader.Item(strSubdivisionField)) Then strSubdivision = Trim(srcReader.Item(strSubdivisionField))
                 Dim legalData = New DirtyFieldData
                 legalData.DataType = CommonUtil.ConvertedDataType.String
                 legalData.FieldName = "Subdivision"
@@ -240,15 +240,15 @@ Partial Public Class frmMain
             '=====================================================================================================================================================================
             ' LOT
             Dim strLot_No = ""
-            Dim strLast_Name As String = String.Empty
+            Dim strLot As String = String.Empty
             If Not String.IsNullOrEmpty(strLot_No) Then
 
-                If Not IsDBNull(srcReader.Item(strLot_No)) Then strLast_Name = Trim(srcReader.Item(strLot_No))
+                If Not IsDBNull(srcReader.Item(strLot_No)) Then strLot = Trim(srcReader.Item(strLot_No))
             End If
             Dim legalDataLot = New DirtyFieldData
             legalDataLot.DataType = CommonUtil.ConvertedDataType.String
             legalDataLot.FieldName = "Lot"
-            legalDataLot.SingleValue = strLast_Name
+            legalDataLot.SingleValue = strLot
             dirtyLegals.Add(legalDataLot)
             '******************************************************************
             ' SEC
